@@ -1,0 +1,12 @@
+using Newtonsoft.Json.Linq;
+
+namespace CU.ALGEMEEN
+{
+    /// <summary>
+    /// No members yet.
+    /// </summary>
+    public class JSONparse
+    {
+
+    }
+}

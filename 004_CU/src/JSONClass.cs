@@ -1,0 +1,97 @@
+using System;
+using System.IO;
+using System.Text;
+using System.Windows.Forms;
+using System.Net;
+using System.Xml.Serialization;
+
+namespace CU
+{
+    public class JSONClass
+    {
+        public string LS_BASEURL;
+
+        public string SEND_COMMAND(string MYCOMMAND)
+        {
+
+            if (G.LOGINERRORCNT > 5)
+            {
+                MessageBox.Show("opgepast er zijn reeds meer dan 5 verkeerde login pogingen: stop programma, wacht 10 minuten en begin dan opnieuw");
+                return "ERROR";
+            }
+
+            WebRequest httpWebRequest;
+            try
+            {
+                httpWebRequest = WebRequest.Create(LS_BASEURL);
+            }
+            catch  { return "ERROR BADSERVER"; }
+
+            
+
+            httpWebRequest.Credentials = CredentialCache.DefaultCredentials;
+
+
+
+            httpWebRequest.Method = "POST";
+            httpWebRequest.ContentType = "application/json";
+
+            string response;
+
+            Stream requestStream;
+
+            try
+            {
+                requestStream = httpWebRequest.GetRequestStream();
+            }
+            catch { return "ERROR SERVER NIET BEREIKBAAR"; }
+            
+
+            string requestMessage = MYCOMMAND;
+            byte[] requestBytes = System.Text.Encoding.UTF8.GetBytes(requestMessage);
+            requestStream.Write(requestBytes, 0, requestBytes.Length);
+            requestStream.Close();
+
+
+
+            try
+            {
+                WebResponse response1 = httpWebRequest.GetResponse();
+                response = ((HttpWebResponse)response1).StatusDescription;
+
+                // Get the stream containing content returned by the server.
+
+                requestStream = response1.GetResponseStream();
+                StreamReader reader = new StreamReader(requestStream);
+                String RESULT = reader.ReadToEnd();
+
+                
+                if (RESULT == "0")
+                {
+                    response = "ERROR Login Failed";
+                    return response;
+                }
+
+                response = RESULT;
+
+                // Clean up the streams.
+                reader.Close();
+                requestStream.Close();
+                response1.Close();
+
+
+                return response;
+            }
+            catch (Exception ex)
+            {
+                G.U.ShowAlert(ex.Message);
+
+                return "ERROR";
+            }
+
+
+
+        }//SEND_COMMAND 
+
+    }// class JSONClass
+}

@@ -1,0 +1,18 @@
+using System.Collections.Generic;
+
+namespace CU
+{
+    public class JSONobj
+    {
+        public string S;
+        public int I;
+        public JSONobj PA;
+        public enum IKBENE { IKBEN_S = 0, IKBEN_I = 1, IKBEN_AR = 2, IKBEN_DIC = 3, IKBENnull = 4, IKBENERROR = 5 };
+        public IKBENE IKBEN = IKBENE.IKBENERROR;
+
+        public SortedList<string, JSONobj> DIC = new SortedList<string, JSONobj>();
+        public List<JSONobj> AR = new List<JSONobj>();
+
+
+    }//class JSONobj
+}

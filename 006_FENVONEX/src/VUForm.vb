@@ -1,0 +1,6 @@
+''' <summary>
+''' Empty; size and title are set in InitializeComponent.
+''' </summary>
+Public Class VUForm
+
+End Class
