@@ -482,7 +482,7 @@ Public Class MAIN_Class
         G.DT.M_RAPPORT_PRINT_GRAF_Click()
     End Sub
     Private Sub M_ADMIN_Click(sender As Object, e As EventArgs) Handles M_ADMIN.Click
-        ADMIN_SCRIPTform.Show()
+        DEVELOPERClass.Show()
         G.MAIN.Hide()
     End Sub
     Private Sub M_DEVELOPER_INSTALL_Click(sender As Object, e As EventArgs) Handles M_DEVELOPER_INSTALL.Click

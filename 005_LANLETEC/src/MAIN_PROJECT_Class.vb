@@ -97,7 +97,7 @@ Public Class MAIN_PROJECT_Class
     If FORMM.User.Text = "###LIFEGUIDEON" Then
       DIRDEF = G.ROOTDIR & "\\ENQUETES\\###LIFEGUIDE"
       If Not G.U.DirectoryExists(DIRDEF) Then
-        G.U.CreateDirectory(DIRDEF, UtilityClass.MAP.LSDBMAP)
+        G.U.CreateDirectory(DIRDEF, CU.UtilityClass.MAP.LSDBMAP)
       End If
       Exit Sub
     End If
@@ -319,7 +319,7 @@ Public Class MAIN_PROJECT_Class
       G.P.RESPONSESLOADED = True
       ' When questions are already loaded, scoring is rerun so scores follow the new responses.
       If G.P.VRAGENLOADED Then       ' scor als  start doen 
-        Dim SCORFULL As String = G.U.GetMAP("SCOR_LOCAL.txt", UtilityClass.MAP.PROGRAMDIR)
+        Dim SCORFULL As String = G.U.GetMAP("SCOR_LOCAL.txt", CU.UtilityClass.MAP.PROGRAMDIR)
         Dim MM = G.MAIN.TASK_JS.EVALUATE_SCORING(10000, SCORFULL)
 
 
@@ -1049,7 +1049,7 @@ Public Class MAIN_PROJECT_Class
       Exit Sub
     End If
 
-    Dim FULLSCOR = G.U.GetMAP("SCOR_LOCAL.txt", UtilityClass.MAP.PROGRAMDIR)
+    Dim FULLSCOR = G.U.GetMAP("SCOR_LOCAL.txt", CU.UtilityClass.MAP.PROGRAMDIR)
     Dim MM = G.MAIN.TASK_JS.EVALUATE_SCORING(10000, FULLSCOR)
 
     If MM Then

@@ -5,6 +5,7 @@ Imports CU
 ''' instance parses one text at a time.
 ''' </summary>
 Public Class JSONClass
+    Inherits CU.JSONClass
     ''' <summary>
     ''' Loop states for objects and lists: key expected, value expected, or comma or closing bracket
     ''' expected.

@@ -123,14 +123,14 @@ Public Class RESPONSESorTOKEN2DBClass
 
         RDB.CLEAR()
         Dim ROWCOLSLONG As Collection
-        Dim ROWCOLSSHORT As Collection = CU.G.U.ConvertDelimitedCSV(FNSHORT)
+        Dim ROWCOLSSHORT As Collection = G.U.ConvertDelimitedCSV(FNSHORT)
 
         Dim SELSLIST As String
-        ROWCOLSLONG = CU.G.U.ConvertDelimitedCSV(FNLONG)
+        ROWCOLSLONG = G.U.ConvertDelimitedCSV(FNLONG)
         SELSLIST = ""
         If Not FNLONGSELECT = "" Then SELSLIST = CU.G.U.GetText(FNLONGSELECT, "", "", False, CU.UtilityClass.MAP.DATAMAP)
 
-        If Not CU.G.U.CheckDelimited(ROWCOLSSHORT) Then
+        If Not G.U.CheckDelimited(ROWCOLSSHORT) Then
             MsgBox("er is een fout bij inlezen CSV")
             Return False
         End If

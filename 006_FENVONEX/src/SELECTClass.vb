@@ -91,7 +91,7 @@ Public Class SELECTClass
         ' Preset so that closing the window by the control box, which sets no text, counts as
         ' cancel; an item whose text is "CANCEL" counts as cancel too.
         MYCATEGORY = "CANCEL"
-        FRM.ShowDialog(MAIN)
+        FRM.ShowDialog(G.MYMAIN)
         ' True after any shown dialog, cancelled or not; False only for an empty ANSWERS.
         Go_OK = True
         If MYCATEGORY = "CANCEL" Then
@@ -318,11 +318,11 @@ Public Class SELECTClass
     ' alleen items in beiden mogen getoond
     '******************************
         If COL2.Count > COL1.Count Then
-            MsgBox("deze test bevat meer items dan uw groep: U kunt deze test hier niet gebruiken zie: " & MYTEMP & "\t.txt")
+            MsgBox("deze test bevat meer items dan uw groep: U kunt deze test hier niet gebruiken zie: " & G.MYTEMP & "\t.txt")
 
             ' Overwrites the file with one line per item: list name, 1-based position and text
             ' with no space between, e.g. "COL1 3abc".
-            Dim FD As IO.StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(MYTEMP & "\t.txt", False)
+            Dim FD As IO.StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(G.MYTEMP & "\t.txt", False)
             Dim GZ As Integer = 0
             For Each ANSW In COL1
                 GZ += 1

@@ -2,6 +2,7 @@ Imports System.IO
 Imports CU
 
 Public Class UtilityClass
+    Inherits CU.UtilityClass
     Public JAVASCRIPTHELPLOADED As Boolean = False 'dit is om te bepalen of de javasctipthelp file wel of niet geladen moet worden in de webgenerator
 
     ''' <summary>
