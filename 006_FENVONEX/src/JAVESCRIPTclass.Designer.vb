@@ -22,7 +22,7 @@ Partial Class JAVESCRIPTclass
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.WB = New System.Windows.Forms.WebBrowser()
+        Me.WB = New JINTBROWSER.JintBrowser()
         Me.SuspendLayout()
         '
         'WB
@@ -46,5 +46,5 @@ Partial Class JAVESCRIPTclass
         Me.ResumeLayout(False)
 
     End Sub
-    Friend WithEvents WB As System.Windows.Forms.WebBrowser
+    Friend WithEvents WB As JINTBROWSER.JintBrowser
 End Class

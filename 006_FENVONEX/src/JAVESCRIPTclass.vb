@@ -268,7 +268,7 @@ Public Class JAVESCRIPTclass 'JAVESC jvs javesc
         HTMLFN = FILE
     End Sub
     Public Function EvaluateJava() As String
-        WB.Url = New Uri("file:///" & HTMLFN)
+        WB.Url = New Uri(HTMLFN)
         ' ADD WEB CONTROL FOR EXTERNAL USE
         WB.ObjectForScripting = Me
         '--------------------------------------------wait for page to complete
