@@ -24,7 +24,7 @@ namespace CU
 
             String CMDFILE = G.U.GetMAP(FN, UtilityClass.MAP.TEMP);
             G.U.WriteText("ZIPCOMMAND.txt", CMDFILE, UtilityClass.MAP.TEMP);
-            string appFile = AppDomain.CurrentDomain.BaseDirectory + "\\LSDBZIP.exe";
+            string appFile = AppDomain.CurrentDomain.BaseDirectory + "/LSDBZIP.exe";
             ProcessStartInfo pi = new ProcessStartInfo(appFile);
             System.Diagnostics.Process zip = new Process();
             zip.StartInfo = pi;
