@@ -226,10 +226,9 @@ namespace CUTSK
             {
                 FILE = G.P.GetFULLNAMEinENQ("HISTORY\\") + FILE + "_RDBTOTAL.XML";
                 OLDPRESENT = true;
-                // This return, and the AddData failure below, exit without PopLocal.
                 if (!SDOLD.LOAD(FILE, false, "TOKEN"))
                 {
-                    G.U.ShowAlert(FILE + " niet gevonden"); return false;
+                    G.U.ShowAlert(FILE + " niet gevonden"); G.U.PopLocal(); return false;
                 }
                 SDOLD.RELOADKEY();
             }
@@ -242,13 +241,13 @@ namespace CUTSK
             }
             AA = G.U.GetMAP("USERSEXCEL.xml", MAP.PAR);
             TABEL.LOAD(AA, false, "");
-            // Scans rows 1 to 1000 without stopping at the end of the table. Rows without "@" in
-            // EMAIL are skipped.
+            // Scans rows 1 to 1000, up to the end of the table. Rows without "@" in EMAIL are
+            // skipped.
             Int32 I = 1;
             Int32 MAXI = 1000;
             while (true)
             {
-                TABEL.SELECTROW(I);
+                if (!TABEL.SELECTROW(I)) break;
                 AA = TABEL.D("EMAIL");
                 String TOK = TABEL.D("TOKEN");
                 if (AA.Contains("@"))
@@ -257,6 +256,7 @@ namespace CUTSK
                     if (!RESP)
                     {
                         G.U.ShowAlert("kan data niet ophalen");
+                        G.U.PopLocal();
                         return false;
                     }
                 }
@@ -284,7 +284,8 @@ namespace CUTSK
         private Boolean AddData(String EMAIL, String TOKEN, Boolean OLDPRESENT, CU_SD SDOLD)
         {
             String A;
-            String LS_BASEURL = "http://203.0.113.10:9090/RPCGSMhub/GSMmasterLANLETEC.php";
+            String LS_BASEURL = G.U.GetT("LIFEGUIDELINK");
+            if (LS_BASEURL == "") LS_BASEURL = "http://203.0.113.10:9090/RPCGSMhub/GSMmasterLANLETEC.php";
             // The email is inserted into the JSON unescaped.
             String Q = "{\"id\":1,\"method\":\"getdataplus\",\"params\":[\"API_KEY_PLACEHOLDER\",\"$$USER\"]}";
             Q = Q.Replace("$$USER", EMAIL);
