@@ -82,10 +82,10 @@ namespace CUTSK
             String LAB = G.U.GetMAP("LABELS.TXT", MAP.ENQ);
             String Llab = G.U.GetMAP("LONGLABELS.TXT", MAP.ENQ);
             // Builds RDBENQ from the freshly downloaded short and long CSV files plus the label
-            // files. This return does not pop the local context.
+            // files.
             if (!FENVONEX.G.RESPONSESorTOKEN2DB.GetRDB(RSP, LRSP, LAB, JAVASCRIPTMERGE.RDBENQ, Llab))
             {
-                G.U.ShowAlert(" RDBENQ bestaat niet"); return false;
+                G.U.ShowAlert(" RDBENQ bestaat niet"); G.U.PopLocal(); return false;
             }
             A = G.U.GetMAP("SCOR_LOCAL.txt", MAP.ENQ);
             // A scoring failure only alerts; the job still counts as reloaded.

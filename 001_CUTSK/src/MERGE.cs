@@ -72,14 +72,18 @@ namespace CUTSK
                 G.U.PopLocal(); return;
             }
             MAPPEN = A1.ConvertListToBARstring(B, "|");
-            // These empty returns leave the local context pushed.
-            if (MAPPEN == "") return;
+            if (MAPPEN == "") { G.U.PopLocal(); return; }
+            G.U.SetT("MERGEENQUETES", MAPPEN, true);
             // EXCEL is always offered as a reload item ahead of the chosen surveys.
             MAPPEN = "|EXCEL" + MAPPEN;
             MAPPEN = A1.Go(MAPPEN, "selecteer de items die bij MERGE update moeten herladen worden", true, false);
-            if (MAPPEN == "") return;
+            if (MAPPEN == "") { G.U.PopLocal(); return; }
             G.U.SetT("FAST_RELOAD", MAPPEN, true);
-            FAST_RELOAD.F.ReLoadALL();    
+            // ReLoad pushes each survey itself, so the saved slot is emptied while it runs.
+            S = G.U.GetT("CURRENTENQDIR_SAVED");
+            G.U.SetT("CURRENTENQDIR_SAVED", "");
+            FAST_RELOAD.F.ReLoadALL();
+            G.U.SetT("CURRENTENQDIR_SAVED", S);
             DoMerge(B);
             G.U.PopLocal();
             G.U.ShowAlert("Gedaan");

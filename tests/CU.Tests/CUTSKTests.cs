@@ -83,5 +83,91 @@ namespace CU.Tests
             }
             Assert.Equal("", G.U.GetT("CURRENTENQDIR_SAVED"));
         }
+
+        // A survey folder as a load from the server leaves it: server settings, labels, a scoring
+        // script that steps through every row, and the merge key and label.
+        static void SURVEY(string NAME, string SID, string LINK, string LABEL, string COLS)
+        {
+            G.U.SetT("CURRENTENQDIR", NAME);
+            foreach (string[] KV in new[] { new[] { "SERVERLINK", LINK }, new[] { "USER", "tester" }, new[] { "PASWOORD", G.AES.ENCODEB64("geheim") },
+                new[] { "ENQSID", SID }, new[] { "MERGEKEY", "KEY" }, new[] { "MERGELABEL", LABEL } })
+                G.U.SetT(KV[0], KV[1], true);
+            G.U.WriteText("LABELS.TXT", string.Join("=-\n", ("id token submitdate KEY GESLACHT LEEFTIJD " + COLS).Split(' ')) + "=-\n", UtilityClass.MAP.ENQ);
+            G.U.WriteText("SCOR_LOCAL.txt", "S.STRT(\"RDBENQ\"); while (S.NXT()) {}", UtilityClass.MAP.ENQ);
+        }
+
+        [Fact]
+        public void MergeRELOAD_DownloadsBothSurveys_AndJoinsTheirRowsOnTheKey()
+        {
+            string DIR = NEWROOT("###MERGE_T");
+            G.P.ENQNAME = "###MERGE_T";
+            G.P.CSVDELIM = ";";
+            G.U.SetT("FAST_RELOAD", "|&VOOR|&NA", true);
+            G.U.SetT("MERGEENQUETES", "|VOOR|NA", true);
+            using (LANLETEC.Tests.SURVEYSERVER S = new LANLETEC.Tests.SURVEYSERVER())
+            using (DIALOGS D = new DIALOGS())
+            {
+                SURVEY("VOOR", "123456", S.LINK, "V", "STEM[SQ001] STEM[SQ002] STEM[SQ003] STEM[SQ004] ENERGIE[SQ001] ENERGIE[SQ002] ENERGIE[SQ003] ENERGIE[SQ004] TEVREDEN OPMERK");
+                SURVEY("NA", "654321", S.LINK, "N", "PIJN[SQ001] PIJN[SQ002] PIJN[SQ003] PIJN[SQ004] WERK UREN");
+                G.U.SetT("CURRENTENQDIR", "###MERGE_T");
+                new MERGE().RELOAD();
+                Assert.Contains("NA bijgewerkt", D.TEXTS);
+                Assert.Contains("Gedaan", D.TEXTS);
+            }
+            Assert.Equal("###MERGE_T", G.U.GetT("CURRENTENQDIR"));
+            CU_SD M = RDBTOTAL(DIR);
+            Assert.Equal(9, M.ROWS());
+            M.SELECTKEYEDROW("K001");
+            Assert.Equal("K001", M.D("(V)KEY"));
+            Assert.Equal("K001", M.D("(N)KEY"));
+            Assert.NotEqual("", M.D("(N)PIJN[SQ001]"));
+            M.SELECTKEYEDROW("K009");
+            Assert.Equal("", M.D("(V)KEY"));
+            Assert.Equal("K009", M.D("(N)KEY"));
+            Assert.Contains("(N)WERK=-", File.ReadAllText(Path.Combine(DIR, "LABELS.txt")));
+        }
+
+        [Fact]
+        public void MergeLoad_FromAMergeProject_MergesIntoTheNewFolder_AndReturnsToTheProject()
+        {
+            NEWROOT("###MERGE_OUD");
+            G.P.ENQNAME = "###MERGE_OUD";
+            G.P.CSVDELIM = ";";
+            using (LANLETEC.Tests.SURVEYSERVER S = new LANLETEC.Tests.SURVEYSERVER())
+            using (DIALOGS D = new DIALOGS("MaakNieuwe", "a_b", System.Windows.Forms.DialogResult.OK, "MaakNieuwe", "T", "VOOR", "NA", "OK", "VOOR", "NA", "OK"))
+            {
+                SURVEY("VOOR", "123456", S.LINK, "V", "STEM[SQ001] STEM[SQ002] STEM[SQ003] STEM[SQ004] ENERGIE[SQ001] ENERGIE[SQ002] ENERGIE[SQ003] ENERGIE[SQ004] TEVREDEN OPMERK");
+                SURVEY("NA", "654321", S.LINK, "N", "PIJN[SQ001] PIJN[SQ002] PIJN[SQ003] PIJN[SQ004] WERK UREN");
+                G.U.SetT("CURRENTENQDIR", "###MERGE_OUD");
+                new MERGE().Load();
+                Assert.Contains("verboden tekens", D.TEXTS);
+                new MERGE().Load();
+                Assert.Contains("NA bijgewerkt", D.TEXTS);
+                Assert.Contains("Gedaan", D.TEXTS);
+            }
+            Assert.Equal("###MERGE_OUD", G.U.GetT("CURRENTENQDIR"));
+            Assert.Equal("", G.U.GetT("CURRENTENQDIR_SAVED"));
+            Assert.Equal(9, RDBTOTAL(Path.Combine(G.ROOTDIR, "ENQUETES", "###MERGE_T")).ROWS());
+            Assert.False(File.Exists(Path.Combine(G.ROOTDIR, "ENQUETES", "###MERGE_OUD", "RDBTOTAL.XML")));
+        }
+
+        [Fact]
+        public void MergeRELOAD_StopsWithoutKeyOrLabel()
+        {
+            string DIR = NEWROOT("###MERGE_T");
+            G.P.ENQNAME = "###MERGE_T";
+            G.U.SetT("FAST_RELOAD", "|EXCEL", true);
+            G.U.SetT("MERGEENQUETES", "|VOOR", true);
+            Directory.CreateDirectory(Path.Combine(G.ROOTDIR, "ENQUETES", "VOOR", "PARAMETERS"));
+            using (DIALOGS D = new DIALOGS())
+            {
+                new MERGE().RELOAD();
+                File.WriteAllText(Path.Combine(G.ROOTDIR, "ENQUETES", "VOOR", "PARAMETERS", "MERGEKEY"), "KEY");
+                new MERGE().RELOAD();
+                Assert.Contains("KEY is niet ingevuld bij: VOOR", D.TEXTS);
+                Assert.Contains("LABEL is niet ingevuld bij: VOOR", D.TEXTS);
+            }
+            Assert.False(File.Exists(Path.Combine(DIR, "RDBTOTAL.XML")));
+        }
     }
 }

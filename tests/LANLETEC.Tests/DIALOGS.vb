@@ -1,6 +1,7 @@
 ''' <summary>
 ''' Answers the message and input boxes that the program opens while a test runs, so that no test
-''' waits on a dialog. ANSWERS are used in order (a DialogResult or an input text); when they run
+''' waits on a dialog. ANSWERS are used in order (a DialogResult, the text of a button to click in a
+''' selection form, or an input text); when they run
 ''' out, every box gets OK/Yes. TEXTS keeps what each box said.
 ''' </summary>
 Public Class DIALOGS
@@ -18,10 +19,14 @@ Public Class DIALOGS
 
     Private Sub T_Tick(sender As Object, e As EventArgs) Handles T.Tick
         For Each F As Form In Application.OpenForms.Cast(Of Form).ToList()
-            If Not F.Modal Then Continue For
+            If Not F.Modal OrElse Not F.Visible Then Continue For
             Dim FLD = F.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
             Dim TXT As String = If(FLD IsNot Nothing, CStr(FLD.GetValue(F)), F.Text)
             Dim A As Object = If(ANSWERS.Count > 0, ANSWERS.Dequeue(), Nothing)
+            Dim BT = F.Controls.OfType(Of Button)().FirstOrDefault(Function(B) TypeOf A Is String AndAlso B.Text = A)
+            If BT IsNot Nothing Then
+                TEXTS.Add(F.Text) : BT.PerformClick() : Continue For
+            End If
             For Each TB In F.Controls.OfType(Of TextBox)()
                 If TypeOf A Is String Then TB.Text = A
             Next
