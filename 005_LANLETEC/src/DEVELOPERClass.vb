@@ -338,6 +338,7 @@ Public Class DEVELOPERClass
         S = F.ReadLine
         F.Close()
         SPSSFULLNAME = "c:\temp\SPSSVERGELIJK.txt"
+        My.Computer.FileSystem.CreateDirectory("c:\temp")
         SW = My.Computer.FileSystem.OpenTextFileWriter(SPSSFULLNAME, False)
 
         ' vernietig alle velden
@@ -384,7 +385,7 @@ Public Class DEVELOPERClass
 
         ' er is nog een rij meer dan het aantal RDBTOTAL rijen.
 
-        For J = 1 To c - 1  ' er is nog een rij meer dan het aantal RDBTOTAL rijen.
+        For J = 1 To c  ' er is nog een rij meer dan het aantal RDBTOTAL rijen.
 
             A = T(J).Split(ControlChars.Tab) ' lees rij in
 
@@ -421,6 +422,7 @@ Public Class DEVELOPERClass
                 SW.WriteLine(x & " " & ESPS & " " & EXML)
 
                 If X1 <> X2 Then
+                    SW.Close()
                     MsgBox(CStr(X1) & " en " & CStr(X2) & " verschillen")
                     Exit Sub
                 End If

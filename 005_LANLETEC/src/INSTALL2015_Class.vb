@@ -473,7 +473,7 @@ Public Class INSTALL2015_Class
         ' makenew starts a fresh log; otherwise it appends. A missing h:\temp aborts with an
         ' error.
         If makenew Then
-            If Not My.Computer.FileSystem.DirectoryExists("h:\temp") Then
+            If Not My.Computer.FileSystem.DirectoryExists("h:/temp") Then
                 MsgBox(" cannot access h:\temp : create and reinstall")
                 Err.Raise(999)
 
