@@ -30,17 +30,17 @@ namespace DRAAITAFEL
 
         private void butTERUG_Click(object sender, EventArgs e)
         {
-            // Empty STATUS means the user went back; the caller reads it after the form hides, so
-            // set it before Hide.
+            // Empty STATUS means the user went back; the caller reads it after the form closes, so
+            // set it before Close.
             STATUS = "";
-            this.Hide();
+            this.Close();
         }
 
         private void butRAPPORT_Click(object sender, EventArgs e)
         {
             // "RAPPORT" tells the caller to continue to the report.
             STATUS = "RAPPORT";
-            this.Hide();
+            this.Close();
         }
     }
 

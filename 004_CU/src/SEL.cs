@@ -771,7 +771,7 @@ namespace CU
         public void CLICKONSORTOK(Object sender, System.EventArgs e)
         {
             MYCATEGORY = "OK";
-            FRM.Hide();
+            FRM.Close();
             return;
 
 
@@ -780,7 +780,7 @@ namespace CU
         public void CLICKONSORTCANCEL(Object sender, System.EventArgs e)
         {
             MYCATEGORY = "CANCEL";
-            FRM.Hide();
+            FRM.Close();
             return;
 
 
