@@ -86,7 +86,7 @@ Public Class INSTALL2015_Class
         'run the BAT file with the SHELL.RUN
 
         Dim WshShell As New IWshRuntimeLibrary.WshShell
-        My.Computer.FileSystem.CopyFile("c:\temp\" & INSTALLNAME & "BIN\create" & stub & ".bat", "c:\temp\create" & stub & ".bat", True)
+        My.Computer.FileSystem.CopyFile("c:\temp\" & INSTALLNAME & "BIN\CREATE" & stub & ".BAT", "c:\temp\create" & stub & ".bat", True)
         OUT = "cmd.exe /C C:\temp\CREATE" & stub & ".BAT"
         Application.DoEvents()
         ' Waits for the batch, including its pause prompts, before the message below.
