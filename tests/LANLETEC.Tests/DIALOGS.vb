@@ -1,7 +1,8 @@
 ''' <summary>
 ''' Answers the message and input boxes that the program opens while a test runs, so that no test
-''' waits on a dialog. ANSWERS are used in order (a DialogResult or an input text); when they run
-''' out, every box gets OK/Yes. TEXTS keeps what each box said.
+''' waits on a dialog. ANSWERS are used in order (a DialogResult, an input text, or the text of a
+''' button of the form to click); when they run out, every box gets OK/Yes. TEXTS keeps what each
+''' box said.
 ''' </summary>
 Public Class DIALOGS
     Implements IDisposable
@@ -22,6 +23,12 @@ Public Class DIALOGS
             Dim FLD = F.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
             Dim TXT As String = If(FLD IsNot Nothing, CStr(FLD.GetValue(F)), F.Text)
             Dim A As Object = If(ANSWERS.Count > 0, ANSWERS.Dequeue(), Nothing)
+            Dim BUT = F.Controls.OfType(Of Button).FirstOrDefault(Function(B) TypeOf A Is String AndAlso B.Visible AndAlso B.Text = A)
+            If BUT IsNot Nothing Then
+                TEXTS.Add(TXT)
+                BUT.PerformClick()
+                Continue For
+            End If
             For Each TB In F.Controls.OfType(Of TextBox)()
                 If TypeOf A Is String Then TB.Text = A
             Next
