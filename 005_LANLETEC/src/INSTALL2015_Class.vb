@@ -86,7 +86,7 @@ Public Class INSTALL2015_Class
         'run the BAT file with the SHELL.RUN
 
         Dim WshShell As New IWshRuntimeLibrary.WshShell
-        My.Computer.FileSystem.CopyFile("c:\temp\" & INSTALLNAME & "BIN\create" & stub & ".bat", "c:\temp\create" & stub & ".bat", True)
+        My.Computer.FileSystem.CopyFile("c:\temp\" & INSTALLNAME & "BIN\CREATE" & stub & ".BAT", "c:\temp\create" & stub & ".bat", True)
         OUT = "cmd.exe /C C:\temp\CREATE" & stub & ".BAT"
         Application.DoEvents()
         ' Waits for the batch, including its pause prompts, before the message below.
@@ -473,7 +473,7 @@ Public Class INSTALL2015_Class
         ' makenew starts a fresh log; otherwise it appends. A missing h:\temp aborts with an
         ' error.
         If makenew Then
-            If Not My.Computer.FileSystem.DirectoryExists("h:\temp") Then
+            If Not My.Computer.FileSystem.DirectoryExists("h:/temp") Then
                 MsgBox(" cannot access h:\temp : create and reinstall")
                 Err.Raise(999)
 
