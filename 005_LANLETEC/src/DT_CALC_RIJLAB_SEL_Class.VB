@@ -14,7 +14,7 @@ Public Class DT_CALC_RIJLAB_SEL_Class
 
     Private Sub butOK_Click(sender As Object, e As EventArgs) Handles butOK.Click
         RSTATUS = RSTATUS_SEL.OK
-        Hide()
+        Close()
     End Sub
     Private Sub butCATEGORIE_Click(sender As Object, e As EventArgs) Handles butCATEGORIE.Click
         Dim sel As New FENVONEX.SELECTClass
@@ -26,7 +26,7 @@ Public Class DT_CALC_RIJLAB_SEL_Class
         End Select
 
         RSTATUS = RSTATUS_SEL.CATEGORIE
-        Hide()
+        Close()
     End Sub
 
     Public Sub VELDEN_click(sender As Object, e As EventArgs)

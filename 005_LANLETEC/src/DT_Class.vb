@@ -1138,7 +1138,7 @@ Public Class DT_Class
         ' The half-size chart is drawn and saved as temp\t.png first, then redrawn to fill the
         ' window. The saved image therefore has half the window's width and height.
         DrawSub(False)
-        G.MAIN.CHART_GRAPH.SaveImage(G.MYROOTMAP & "\temp\t.png", ImageFormat.Png)
+        G.MAIN.CHART_GRAPH.SaveImage(G.MYROOTMAP & "/temp/t.png", ImageFormat.Png)
 
         DrawSub(True)
 

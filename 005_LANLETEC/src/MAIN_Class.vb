@@ -201,7 +201,7 @@ Public Class MAIN_Class
         COL = e.ColumnIndex
         G.MAIN_PROJECT.GROEPEN_CellClick(ROW, COL)
     End Sub
-    Private Sub DT_WORK_CellClick(sender As Object, e As DataGridViewCellEventArgs) Handles DT_WORK.CellClick
+    Private Sub DT_WORK_CellClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles DT_WORK.ColumnHeaderMouseClick
         G.DT.DT_WORK_CellClick(e.RowIndex, e.ColumnIndex)
     End Sub
     Private Sub but_DT_VELDEN_SELECT_ALL_Click(sender As Object, e As EventArgs) Handles but_DT_VELDEN_SELECT_ALL.Click

@@ -231,8 +231,9 @@ Public Class SELECTClass
         MYCATEGORY = B.Text
         If MULTISELECT Then
             If MYCATEGORY = "OK" Or MYCATEGORY = "CANCEL" Then
-                ' Hide ends ShowDialog but keeps FRM and its controls for the next call.
-                FRM.Hide()
+                ' Close ends ShowDialog (a modal form is only hidden) and keeps FRM and its controls
+                ' for the next call; under Mono only Close enables the other forms again.
+                FRM.Close()
             Else
                 If CATS.ContainsKey(MYCATEGORY) Then
                     B.BackColor = NOCOLOR
@@ -243,7 +244,7 @@ Public Class SELECTClass
                 End If
             End If
         Else
-            FRM.Hide()
+            FRM.Close()
         End If
     End Sub
     Public Function HInputbox(Titel As String) As String
