@@ -1,7 +1,8 @@
 ''' <summary>
 ''' Answers the message and input boxes that the program opens while a test runs, so that no test
 ''' waits on a dialog. ANSWERS are used in order (a DialogResult or an input text); when they run
-''' out, every box gets OK/Yes. TEXTS keeps what each box said.
+''' out, every box gets OK/Yes. A text that names a button of the box clicks that button (list
+''' forms); only the last opened box is answered. TEXTS keeps what each box said.
 ''' </summary>
 Public Class DIALOGS
     Implements IDisposable
@@ -17,16 +18,18 @@ Public Class DIALOGS
     End Sub
 
     Private Sub T_Tick(sender As Object, e As EventArgs) Handles T.Tick
-        For Each F As Form In Application.OpenForms.Cast(Of Form).ToList()
-            If Not F.Modal Then Continue For
+        For Each F As Form In Application.OpenForms.Cast(Of Form).Where(Function(X) X.Modal).Reverse().Take(1).ToList()
             Dim FLD = F.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
             Dim TXT As String = If(FLD IsNot Nothing, CStr(FLD.GetValue(F)), F.Text)
             Dim A As Object = If(ANSWERS.Count > 0, ANSWERS.Dequeue(), Nothing)
+            Dim BT = BUTTONS(F).FirstOrDefault(Function(B) B.Text.Equals(A))
             For Each TB In F.Controls.OfType(Of TextBox)()
-                If TypeOf A Is String Then TB.Text = A
+                If TypeOf A Is String And BT Is Nothing Then TB.Text = A
             Next
             TEXTS.Add(TXT)
-            If TypeOf A Is DialogResult Then
+            If BT IsNot Nothing Then
+                F.BeginInvoke(New MethodInvoker(AddressOf BT.PerformClick))
+            ElseIf TypeOf A Is DialogResult Then
                 F.DialogResult = A
             ElseIf FLD IsNot Nothing Then
                 F.DialogResult = If(F.Controls.OfType(Of Button).Any(Function(B) B.Text.Replace("&", "") = "Yes"), DialogResult.Yes, DialogResult.OK)
@@ -35,6 +38,10 @@ Public Class DIALOGS
             End If
         Next
     End Sub
+
+    Private Function BUTTONS(C As Control) As IEnumerable(Of Button)
+        Return C.Controls.OfType(Of Button).Concat(C.Controls.Cast(Of Control).SelectMany(Function(X) BUTTONS(X)))
+    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
         T.Stop()
