@@ -157,7 +157,7 @@ namespace CU
 
 
                 if (MYCATEGORY == "OK" || MYCATEGORY == "CANCEL")
-                { FRM.Hide(); }
+                { FRM.DialogResult = DialogResult.OK; }
                 else
                 {
 
@@ -191,7 +191,7 @@ namespace CU
             }
             else
             {
-                FRM.Hide();
+                FRM.DialogResult = DialogResult.OK;
             }
 
         }// CLICKON

@@ -231,8 +231,8 @@ Public Class SELECTClass
         MYCATEGORY = B.Text
         If MULTISELECT Then
             If MYCATEGORY = "OK" Or MYCATEGORY = "CANCEL" Then
-                ' Hide ends ShowDialog but keeps FRM and its controls for the next call.
-                FRM.Hide()
+                ' Setting DialogResult ends ShowDialog but keeps FRM and its controls for the next call.
+                FRM.DialogResult = DialogResult.OK
             Else
                 If CATS.ContainsKey(MYCATEGORY) Then
                     B.BackColor = NOCOLOR
@@ -243,7 +243,7 @@ Public Class SELECTClass
                 End If
             End If
         Else
-            FRM.Hide()
+            FRM.DialogResult = DialogResult.OK
         End If
     End Sub
     Public Function HInputbox(Titel As String) As String
@@ -564,10 +564,10 @@ Public Class SELECTClass
     End Sub
     Private Sub CLICKONSORTOK(sender As Object, e As EventArgs)
         MYCATEGORY = "OK"
-        FRM.Hide()
+        FRM.DialogResult = DialogResult.OK
     End Sub
     Private Sub CLICKONSORTCANCEL(sender As Object, e As EventArgs)
         MYCATEGORY = "CANCEL"
-        FRM.Hide()
+        FRM.DialogResult = DialogResult.OK
     End Sub
 End Class
