@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Answers the message and input boxes that the program opens while a test runs, so that no test
-''' waits on a dialog. ANSWERS are used in order (a DialogResult or an input text); when they run
+''' waits on a dialog. ANSWERS are used in order (a DialogResult, an input text, or buttons to click); when they run
 ''' out, every box gets OK/Yes. TEXTS keeps what each box said.
 ''' </summary>
 Public Class DIALOGS
@@ -22,6 +22,13 @@ Public Class DIALOGS
             Dim FLD = F.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
             Dim TXT As String = If(FLD IsNot Nothing, CStr(FLD.GetValue(F)), F.Text)
             Dim A As Object = If(ANSWERS.Count > 0, ANSWERS.Dequeue(), Nothing)
+            ' A text "X|Y|OK" on a list form clicks its buttons X, Y and OK in turn.
+            If TypeOf A Is String AndAlso F.Controls.OfType(Of Button).Any(Function(B) B.Text = CStr(A).Split("|"c).Last()) Then
+                For Each X In CStr(A).Split("|"c)
+                    F.Controls.OfType(Of Button).First(Function(B) B.Text = X).PerformClick()
+                Next
+                TEXTS.Add(F.Text) : Continue For
+            End If
             For Each TB In F.Controls.OfType(Of TextBox)()
                 If TypeOf A Is String Then TB.Text = A
             Next
