@@ -565,10 +565,10 @@ Public Class SELECTClass
     End Sub
     Private Sub CLICKONSORTOK(sender As Object, e As EventArgs)
         MYCATEGORY = "OK"
-        FRM.Hide()
+        FRM.Close()
     End Sub
     Private Sub CLICKONSORTCANCEL(sender As Object, e As EventArgs)
         MYCATEGORY = "CANCEL"
-        FRM.Hide()
+        FRM.Close()
     End Sub
 End Class

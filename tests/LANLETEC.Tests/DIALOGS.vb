@@ -1,8 +1,8 @@
 ''' <summary>
 ''' Answers the message and input boxes that the program opens while a test runs, so that no test
-''' waits on a dialog. ANSWERS are used in order (a DialogResult or an input text); when they run
-''' out, every box gets OK/Yes. A text that names a button of the box clicks that button (list
-''' forms); only the last opened box is answered. TEXTS keeps what each box said.
+''' waits on a dialog. ANSWERS are used in order (a DialogResult, an input text, or the texts of
+''' buttons of a list form to click in turn, as "X|Y|OK"); when they run out, every box gets OK/Yes.
+''' Only the last opened box is answered. TEXTS keeps what each box said.
 ''' </summary>
 Public Class DIALOGS
     Implements IDisposable
@@ -22,13 +22,14 @@ Public Class DIALOGS
             Dim FLD = F.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
             Dim TXT As String = If(FLD IsNot Nothing, CStr(FLD.GetValue(F)), F.Text)
             Dim A As Object = If(ANSWERS.Count > 0, ANSWERS.Dequeue(), Nothing)
-            Dim BT = BUTTONS(F).FirstOrDefault(Function(B) B.Visible AndAlso B.Text.Equals(A))
+            Dim BTS = If(TypeOf A Is String, CStr(A).Split("|"c), {}).Select(Function(N) BUTTONS(F).FirstOrDefault(Function(B) B.Visible AndAlso B.Text = N)).ToList()
+            Dim CLICK = BTS.Count > 0 AndAlso BTS.Last() IsNot Nothing
             For Each TB In F.Controls.OfType(Of TextBox)()
-                If TypeOf A Is String And BT Is Nothing Then TB.Text = A
+                If TypeOf A Is String And Not CLICK Then TB.Text = A
             Next
             TEXTS.Add(TXT)
-            If BT IsNot Nothing Then
-                F.BeginInvoke(New MethodInvoker(AddressOf BT.PerformClick))
+            If CLICK Then
+                F.BeginInvoke(New MethodInvoker(Sub() BTS.ForEach(Sub(B) B?.PerformClick())))
             ElseIf TypeOf A Is DialogResult Then
                 F.DialogResult = A
             ElseIf FLD IsNot Nothing Then
