@@ -502,7 +502,7 @@ namespace CU
         }
         public void DumpData(string Data, string Label)
         {
-            WriteText(G.ROOTDIR + @"\TEMP\" + Label, Data);
+            WriteText(G.ROOTDIR + @"\temp\" + Label, Data);
 
         }
         /// <summary>
