@@ -101,12 +101,12 @@ Public Class BACKUPClass
         D1 = D1.Replace("\", "")
         Dim data As Byte() = Convert.FromBase64String(D1)
         Dim decodedString As String = Text.Encoding.UTF8.GetString(data)
-        Dim FN As String = CURRENTBACKUPENQMAP & "\RESPONSDATA_" & mode & ".txt"
+        Dim FN As String = CURRENTBACKUPENQMAP & "\RESPONSDATA_" & mode & ".TXT"
         Dim SW1 As IO.StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(FN, False)
         SW1.Write(decodedString)
         SW1.Close()
-        ' The same decoded text is also written as a .csv copy. Selectjob reads the .txt file.
-        FN = FN.Replace(".txt", ".csv")
+        ' The same decoded text is also written as a .csv copy. Selectjob reads the .TXT file.
+        FN = FN.Replace(".TXT", ".csv")
         Dim SW2 As IO.StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(FN, False)
         SW2.Write(decodedString)
         SW2.Close()
@@ -341,7 +341,7 @@ Public Class BACKUPClass
         Z1 = ""
         For Each DIR As String In AR
             Dim A() As String
-            A = DIR.Split("\"c)
+            A = DIR.Split("\"c, "/"c)
             Dim Z As String = A(A.Length - 1)
             ' Choices are passed as one "|"-separated string with a leading bar. Example: folders
             ' X and Y give "|X|Y".
@@ -369,7 +369,7 @@ Public Class BACKUPClass
         Z1 = ""
         For Each DIR As String In AR
             Dim A() As String
-            A = DIR.Split("\"c)
+            A = DIR.Split("\"c, "/"c)
             Dim Z As String = A(A.Length - 1)
             Z1 = Z1 & "|" & Z
         Next
@@ -390,7 +390,7 @@ Public Class BACKUPClass
         Z1 = ""
         For Each DIR As String In AR
             Dim A() As String
-            A = DIR.Split("\"c)
+            A = DIR.Split("\"c, "/"c)
             Dim Z As String = A(A.Length - 1)
             Z1 = Z1 & "|" & Z
         Next
