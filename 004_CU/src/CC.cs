@@ -150,7 +150,7 @@ namespace CU
                 ZANDLOPERFRM.StartPosition = FormStartPosition.CenterScreen;
                 ZANDLOPERFRM.ControlBox = false;
 
-                string PNG = Application.StartupPath + "/zandloper.png";
+                string PNG = AppDomain.CurrentDomain.BaseDirectory + "/zandloper.png";
                 Image image = new Bitmap(PNG);
                 ZANDLOPERFRM.BackgroundImage = image;
                 ZANDLOPERFRM.BackgroundImageLayout = ImageLayout.Stretch;
