@@ -111,4 +111,120 @@ Public Class SERVERJOBSTests
         End Using
         Assert.True(Directory.Exists(Path.Combine(ROOT, "ENQUETES", "###LIFEGUIDE")))
     End Sub
+    <Fact>
+    Public Sub SelectProject_ListsTheChosenSurveysAndMergeFolders_AndCreatesTheSurveyFolder()
+        Using S As New SURVEYSERVER()
+            Dim ROOT = START(S.LINK)
+            Directory.CreateDirectory(Path.Combine(ROOT, "ENQUETES", "###MERGE1"))
+            Using D As New DIALOGS("j", "n", "###MERGE1")
+                LANLETEC.G.MAIN_PROJECT.SelectPROJECT()
+            End Using
+            Assert.Equal("0", P.ENQSID)
+            Assert.Equal("###MERGE1", P.CURRENTENQDIR)
+            Using D As New DIALOGS("j", "n", "Welzijn voormeting(123456)")
+                LANLETEC.G.MAIN_PROJECT.SelectPROJECT()
+            End Using
+            Assert.Equal("123456", P.ENQSID)
+            Assert.Equal("Welzijn voormeting", P.ENQNAME)
+            Assert.Contains("123456", P.ENQUETELISTRAW)
+            Assert.DoesNotContain("654321", P.ENQUETELISTRAW)
+            Assert.True(Directory.Exists(Path.Combine(ROOT, "ENQUETES", P.CURRENTENQDIR)), P.CURRENTENQDIR)
+            Assert.StartsWith("127001_", P.CURRENTENQDIR)
+            Assert.EndsWith("_tester_123456_Welzijn_voormeting", P.CURRENTENQDIR)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LoadData_WritesGroupsAndShortAndLongResponses_AndShowsTheGroups()
+        Using S As New SURVEYSERVER()
+            START(S.LINK)
+            PROJECT("123456", "Welzijn voormeting")
+            Using D As New DIALOGS()
+                Dim MH As ToolStripMenuItem = LANLETEC.G.MAIN.MainMenuStrip.Items.Cast(Of ToolStripItem).First(Function(I) I.Text = "Selectie")
+                MH.DropDownItems(0).PerformClick()   ' Laad/herlaad project database
+            End Using
+            Dim X As New Xml.XmlDocument
+            X.Load(P.GetFULLNAMEinENQ("GROUPS.XML"))
+            Assert.Equal({"Identificatie", "Stemming", "Afsluiting"}, X.SelectNodes("/XML/GROEP").Cast(Of Xml.XmlElement).Select(Function(E) E.GetAttribute("NAAM")))
+            Assert.Equal({"STEM", "ENERGIE"}, X.SelectNodes("/XML/GROEP[@NAAM='Stemming']/Q").Cast(Of Xml.XmlElement).Select(Function(E) E.GetAttribute("QNAAM")))
+            For Each F In {"RESPONSDATA_short.TXT", "RESPONSDATA_short.csv", "RESPONSDATA_long.TXT", "RESPONSDATA_long.csv"}
+                Dim ROWS = FENVONEX.G.U.ConvertDelimitedCSV(P.GetFULLNAMEinENQ(F))
+                Assert.Equal(9, ROWS.Count)
+                Assert.Equal("KEY", ROWS(1)(4))
+                Assert.Equal(If(F.Contains("short"), "V", "Vrouw"), ROWS(2)(5))
+            Next
+            Assert.True(P.RESPONSESLOADED And P.GROEPENLOADED)
+            Assert.Equal({"", "Identificatie", "Stemming", "Afsluiting"}, GRID().Rows.Cast(Of DataGridViewRow).Select(Function(R) CStr(R.Cells(0).Value)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LoadGroups_UnknownSurvey_SaysNoData()
+        Using S As New SURVEYSERVER()
+            START(S.LINK)
+            PROJECT("999999", "Onbekend")
+            Using D As New DIALOGS()
+                Assert.False(LANLETEC.G.MAIN_PROJECT.LOADGROEPENifNotLoaded())
+                Assert.Equal({" geen data"}, D.TEXTS)
+            End Using
+            Assert.False(File.Exists(P.GetFULLNAMEinENQ("GROUPS.XML")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LoadResponses_SurveyOfAnotherUser_SaysNoPermission()
+        Using S As New SURVEYSERVER()
+            START(S.LINK, "demouser", "<DEMO_PASSWORD>")
+            PROJECT("654321", "Welzijn nameting")
+            Using D As New DIALOGS()
+                Assert.False(LANLETEC.G.MAIN_PROJECT.MENU_LOADresponses())
+                Assert.Equal({" geen data : hebt u wel het goede project gekozen?"}, D.TEXTS)
+            End Using
+            Assert.False(File.Exists(P.GetFULLNAMEinENQ("RESPONSDATA_short.TXT")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Backup_CreatesTheChosenSurveys_AndSelectLoadsTheBackupGroups()
+        Using S As New SURVEYSERVER()
+            Dim ROOT = START(S.LINK)
+            Using D As New DIALOGS("j", "n")
+                LANLETEC.G.BACKUP.BACKUPjob()
+            End Using
+            Dim DATUM = Format(Now, "yyyyMMdd")
+            Dim USERDIR = Directory.GetDirectories(Path.Combine(ROOT, "BACKUPS", DATUM)).Single()
+            Dim ENQDIR = Directory.GetDirectories(USERDIR).Single()
+            Assert.EndsWith("_tester_123456_Welzijn_voormeting", ENQDIR)
+            Assert.Equal({"GROUPS.XML", "GROUPS_EXTENDED.XML", "RESPONSDATA_long.TXT", "RESPONSDATA_long.csv", "RESPONSDATA_short.TXT", "RESPONSDATA_short.csv"},
+                         Directory.GetFiles(ENQDIR).Select(Function(F) Path.GetFileName(F)).OrderBy(Function(F) F, StringComparer.Ordinal))
+            Using D As New DIALOGS(DATUM, Path.GetFileName(USERDIR), Path.GetFileName(ENQDIR))
+                LANLETEC.G.BACKUP.Selectjob()
+            End Using
+            Assert.Equal(DATUM, P.BACKUPDATUM)
+            Assert.Equal(Path.GetFileName(USERDIR) & "\" & Path.GetFileName(ENQDIR), P.CURRENTENQDIR)
+            Assert.Equal("-", LANLETEC.G.MAIN_PROJECT.LABELS("ENERGIE[SQ004]"))
+            Assert.Equal({"", "Identificatie", "Stemming", "Afsluiting"}, GRID().Rows.Cast(Of DataGridViewRow).Select(Function(R) CStr(R.Cells(0).Value)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GetUserInfo_WritesTheParticipants_AndSaysWhenThereAreNone()
+        Using S As New SURVEYSERVER()
+            START(S.LINK)
+            PROJECT("123456", "Welzijn voormeting")
+            Using D As New DIALOGS()
+                Assert.True(LANLETEC.G.MAIN_PROJECT.GetUserInfo())
+                Assert.Equal({"user info loaded (9 tokens)"}, D.TEXTS)
+            End Using
+            Dim LINES = File.ReadAllLines(P.GetFULLNAMEinENQ("USERINFO.TXT"))
+            Assert.Equal("""token"",""firstname"",""lastname"",""email"",""emailstatus"",""remindercount"",""completed"",""usesleft""", LINES(0))
+            Assert.Equal(10, LINES.Length)
+            PROJECT("654321", "Welzijn nameting")
+            Using D As New DIALOGS()
+                LANLETEC.G.MAIN_PROJECT.GetUserInfo()
+                Assert.Equal({" Geen Token Table"}, D.TEXTS)
+            End Using
+            Assert.False(File.Exists(P.GetFULLNAMEinENQ("USERINFO.TXT")))
+        End Using
+    End Sub
 End Class
