@@ -1,7 +1,8 @@
 ''' <summary>
 ''' Answers the message and input boxes that the program opens while a test runs, so that no test
-''' waits on a dialog. ANSWERS are used in order (a DialogResult, an input text, or the texts of
-''' buttons of a list form to click in turn, as "X|Y|OK"); when they run out, every box gets OK/Yes.
+''' waits on a dialog. ANSWERS are used in order (a DialogResult, an input text, texts for the text
+''' boxes in tab order, or the texts of buttons of a list form to click in turn, as "X|Y|OK"); when
+''' they run out, every box gets OK/Yes.
 ''' Only the last opened box is answered. TEXTS keeps what each box said.
 ''' </summary>
 Public Class DIALOGS
@@ -24,8 +25,10 @@ Public Class DIALOGS
             Dim A As Object = If(ANSWERS.Count > 0, ANSWERS.Dequeue(), Nothing)
             Dim BTS = If(TypeOf A Is String, CStr(A).Split("|"c), {}).Select(Function(N) BUTTONS(F).FirstOrDefault(Function(B) B.Visible AndAlso B.Text = N)).ToList()
             Dim CLICK = BTS.Count > 0 AndAlso BTS.Last() IsNot Nothing
-            For Each TB In F.Controls.OfType(Of TextBox)()
-                If TypeOf A Is String And Not CLICK Then TB.Text = A
+            Dim TBS = F.Controls.OfType(Of TextBox)().OrderBy(Function(B) B.TabIndex).ToList()
+            For I = 0 To TBS.Count - 1
+                If TypeOf A Is String And Not CLICK Then TBS(I).Text = A
+                If TypeOf A Is String() Then TBS(I).Text = A(I)
             Next
             TEXTS.Add(TXT)
             If CLICK Then

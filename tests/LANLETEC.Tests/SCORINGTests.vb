@@ -17,8 +17,6 @@ Public Class SCORINGTests
         G.U.SetandCheckCURRENTENQDIR()
         G.MAIN.TASK_JS.RDBTOTAL.LOAD(G.P.GetFULLNAMEinENQ("RDBTOTAL.XML"), False, "")
         G.MAIN.TASK_JS.RDBENQ.LOAD(G.P.GetFULLNAMEinENQ("RDBENQ.XML"), False, "")
-        ' The hourglass picture is read beside the running exe, here the test host.
-        File.Copy(Path.Combine(My.Application.Info.DirectoryPath, "zandloper.png"), Path.Combine(Application.StartupPath, "zandloper.png"), True)
         Using New DIALOGS()
             Assert.True(G.MAIN_PROJECT.LOADGROEPENifNotLoaded() AndAlso G.MAIN_PROJECT.MENU_LOADresponses() AndAlso G.MAIN_PROJECT.MENU_STELVRAGENIN())
         End Using

@@ -16,6 +16,8 @@ Public Class SURVEYSERVER
         Dim EXE = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SURVEYSERVER.exe")
         P = Process.Start(New ProcessStartInfo("mono", $"""{EXE}"" {PORT} ""{If(DATADIR, DATA)}""") With {.UseShellExecute = False, .RedirectStandardOutput = True})
         P.BeginOutputReadLine()
+        ' The server jobs show the hourglass picture, read beside the running exe: here the test host.
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "zandloper.png"), Path.Combine(Application.StartupPath, "zandloper.png"), True)
         LINK = $"http://127.0.0.1:{PORT}/v{V}/index.php/admin/remotecontrol"
         For I = 1 To 100
             Try
