@@ -44,6 +44,7 @@ Public Class DT_Class
             End If
             G.MAIN.TASK_JS.RDBTOTAL.LOAD(NF, False, "")
         End If
+        CU.G.U.SetT("LAST_SELECTIE_GO", CStr(NUMMER), True)
         SelectDT(NUMMER)
     End Sub
 #End Region

@@ -49,6 +49,9 @@ Partial Class MAIN_Class
         Me.M_PROJECT_OLDVERSION = New System.Windows.Forms.ToolStripMenuItem()
         Me.MH_RAPPORT = New System.Windows.Forms.ToolStripMenuItem()
         Me.M_RAPPORT_OPEN = New System.Windows.Forms.ToolStripMenuItem()
+        Me.M_RAPPORT_REFRESHSCHERM = New System.Windows.Forms.ToolStripMenuItem()
+        Me.M_RAPPORT_REFRESHDATA = New System.Windows.Forms.ToolStripMenuItem()
+        Me.M_RAPPORT_SHOW = New System.Windows.Forms.ToolStripMenuItem()
         Me.HELP_RAPPORT = New System.Windows.Forms.ToolStripMenuItem()
         Me.M_RAPPORT_PRINT_GRAF = New System.Windows.Forms.ToolStripMenuItem()
         Me.MH_ADMIN = New System.Windows.Forms.ToolStripMenuItem()
@@ -252,7 +255,7 @@ Partial Class MAIN_Class
         '
         'MH_RAPPORT
         '
-        Me.MH_RAPPORT.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.M_RAPPORT_OPEN, Me.HELP_RAPPORT, Me.M_RAPPORT_PRINT_GRAF})
+        Me.MH_RAPPORT.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.M_RAPPORT_OPEN, Me.M_RAPPORT_REFRESHSCHERM, Me.M_RAPPORT_REFRESHDATA, Me.M_RAPPORT_SHOW, Me.HELP_RAPPORT, Me.M_RAPPORT_PRINT_GRAF})
         Me.MH_RAPPORT.Name = "MH_RAPPORT"
         Me.MH_RAPPORT.Size = New System.Drawing.Size(61, 20)
         Me.MH_RAPPORT.Text = "Rapport"
@@ -262,6 +265,27 @@ Partial Class MAIN_Class
         Me.M_RAPPORT_OPEN.Name = "M_RAPPORT_OPEN"
         Me.M_RAPPORT_OPEN.Size = New System.Drawing.Size(148, 22)
         Me.M_RAPPORT_OPEN.Text = "Open Rapport"
+        '
+        'M_RAPPORT_REFRESHSCHERM
+        '
+        Me.M_RAPPORT_REFRESHSCHERM.Name = "M_RAPPORT_REFRESHSCHERM"
+        Me.M_RAPPORT_REFRESHSCHERM.Size = New System.Drawing.Size(148, 22)
+        Me.M_RAPPORT_REFRESHSCHERM.Text = "Refresh Scherm"
+        Me.M_RAPPORT_REFRESHSCHERM.Visible = False
+        '
+        'M_RAPPORT_REFRESHDATA
+        '
+        Me.M_RAPPORT_REFRESHDATA.Name = "M_RAPPORT_REFRESHDATA"
+        Me.M_RAPPORT_REFRESHDATA.Size = New System.Drawing.Size(148, 22)
+        Me.M_RAPPORT_REFRESHDATA.Text = "Refresh data"
+        Me.M_RAPPORT_REFRESHDATA.Visible = False
+        '
+        'M_RAPPORT_SHOW
+        '
+        Me.M_RAPPORT_SHOW.Name = "M_RAPPORT_SHOW"
+        Me.M_RAPPORT_SHOW.Size = New System.Drawing.Size(148, 22)
+        Me.M_RAPPORT_SHOW.Text = "Show Rapport"
+        Me.M_RAPPORT_SHOW.Visible = False
         '
         'HELP_RAPPORT
         '
@@ -771,6 +795,9 @@ Partial Class MAIN_Class
     Friend WithEvents MH_QUIT As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MH_RAPPORT As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents M_RAPPORT_OPEN As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents M_RAPPORT_REFRESHSCHERM As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents M_RAPPORT_REFRESHDATA As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents M_RAPPORT_SHOW As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MH_ADMIN As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents M_ADMIN As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents DG3 As System.Windows.Forms.DataGridView

@@ -477,6 +477,15 @@ Public Class MAIN_Class
     Private Sub M_RAPPORT_OPEN_Click(sender As Object, e As EventArgs) Handles M_RAPPORT_OPEN.Click
         G.TASK_RAPP.menuOPENorClose()
     End Sub
+    Private Sub M_RAPPORT_REFRESHSCHERM_Click(sender As Object, e As EventArgs) Handles M_RAPPORT_REFRESHSCHERM.Click
+        G.TASK_RAPP.REFRESHSCHERM()
+    End Sub
+    Private Sub M_RAPPORT_REFRESHDATA_Click(sender As Object, e As EventArgs) Handles M_RAPPORT_REFRESHDATA.Click
+        G.TASK_RAPP.butREFRESHDATA()
+    End Sub
+    Private Sub M_RAPPORT_SHOW_Click(sender As Object, e As EventArgs) Handles M_RAPPORT_SHOW.Click
+        G.TASK_RAPP.myShowREPORT()
+    End Sub
     'rapport menu
     Private Sub M_RAPPORT_PRINT_GRAF_Click(sender As Object, e As EventArgs) Handles M_RAPPORT_PRINT_GRAF.Click
         G.DT.M_RAPPORT_PRINT_GRAF_Click()

@@ -10,11 +10,30 @@ Public Class TASK_RAPPORT_Class
     Dim FNRTF As String
     Dim OPENFN As String
 
+    ''' <summary>
+    ''' Switches between the report with each {MARKER} replaced by its row's DATA and the report
+    ''' with the fields; the text with the fields is kept while the values show.
+    ''' </summary>
     Public Sub myShowREPORT()
+        SHOWISON = Not SHOWISON
+        If SHOWISON Then
+            FIELDSRTF = G.MAIN.RTF_RAPPORT.Rtf
+            For Each RE As Xml.XmlElement In RAPRoot.ChildNodes
+                Dim MRK As String = "{" + RE.GetAttribute("MARKER") + "}"
+                ' Mono's Find does not select what it finds, so it is selected here.
+                Do While G.MAIN.RTF_RAPPORT.Find(MRK) >= 0
+                    G.MAIN.RTF_RAPPORT.Select(G.MAIN.RTF_RAPPORT.Find(MRK), MRK.Length)
+                    G.MAIN.RTF_RAPPORT.SelectedText = RE.GetAttribute("DATA")
+                Loop
+            Next
+        Else
+            G.MAIN.RTF_RAPPORT.Rtf = FIELDSRTF
+        End If
         DOREFRESH()
     End Sub
 
     Dim SHOWISON As Boolean = False
+    Dim FIELDSRTF As String
     Sub DOREFRESH()
         G.MAIN.RTF_RAPPORT.Top = 50
         Dim hh As Double = G.MAIN.Height - 60
@@ -144,20 +163,29 @@ Public Class TASK_RAPPORT_Class
         End If
 
         RefreshTAB()
-        myShowREPORT()
+        DOREFRESH()
         G.MAIN.M_RAPPORT_OPEN.Text = "Sluit rapport"
+        G.MAIN.M_RAPPORT_REFRESHSCHERM.Visible = True
+        G.MAIN.M_RAPPORT_REFRESHDATA.Visible = True
+        G.MAIN.M_RAPPORT_SHOW.Visible = True
 
+        ' Over an open selection the report keeps the selection beneath it, for M_JOB to switch to.
         If G.MAIN.SelectIsVisible Then
             G.MAIN.M_JOB.Visible = True
             G.MAIN.M_JOB.Text = "terug naar selectie"
             G.MAIN.M_JOB.Tag = 2
+            G.MAIN.MEN = MAIN_Class.MENM.RAPPORT
+            G.MAIN.DG1.Show()
+        Else
+            G.MAIN.UpdateWindow(MAIN_Class.MENM.RAPPORT)
         End If
 
 
     End Sub
     Sub menuCLOSE()
-        ' The report view is hidden before the prompts. Answering No drops the changes without
-        ' writing either file.
+        ' The fields come back before anything is saved. The report view is hidden before the
+        ' prompts. Answering No drops the changes without writing either file.
+        If SHOWISON Then myShowREPORT()
         G.MAIN.HideAll()
         If (MsgBox("save rapport?", MsgBoxStyle.YesNo)) = MsgBoxResult.No Then
             OPENFN = ""
@@ -166,6 +194,9 @@ Public Class TASK_RAPPORT_Class
 
             G.MAIN.M_JOB.Visible = False
             G.MAIN.M_RAPPORT_OPEN.Text = "Open rapport"
+            G.MAIN.M_RAPPORT_REFRESHSCHERM.Visible = False
+            G.MAIN.M_RAPPORT_REFRESHDATA.Visible = False
+            G.MAIN.M_RAPPORT_SHOW.Visible = False
             Exit Sub
         End If
 
@@ -203,6 +234,9 @@ Public Class TASK_RAPPORT_Class
 
         G.MAIN.M_JOB.Visible = False
         G.MAIN.M_RAPPORT_OPEN.Text = "Open rapport"
+        G.MAIN.M_RAPPORT_REFRESHSCHERM.Visible = False
+        G.MAIN.M_RAPPORT_REFRESHDATA.Visible = False
+        G.MAIN.M_RAPPORT_SHOW.Visible = False
 
 
     End Sub
@@ -319,7 +353,9 @@ Public Class TASK_RAPPORT_Class
     End Sub
 
     Sub REFRESHSCHERM()
-        Dim x As String = ""
+        ' The markers are read from the text with the fields.
+        If SHOWISON Then myShowREPORT()
+        Dim x As String = G.MAIN.RTF_RAPPORT.Text
         Dim xx() As String = x.Split(CChar("{"))
         Dim NW As Integer = xx.Count
         Dim I As Integer
@@ -531,7 +567,7 @@ Public Class TASK_RAPPORT_Class
                             ByVal e As System.EventArgs)
         ' This replaces whatever was on the clipboard with the image in temp\t.png before pasting
         ' it.
-        Dim i As Image = Image.FromFile(G.MYROOTMAP + "\temp\t.png")
+        Dim i As Image = Image.FromFile(G.MYROOTMAP + "/temp/t.png")
         Clipboard.SetImage(i)
         G.MAIN.RTF_RAPPORT.Paste()
 

@@ -1,7 +1,8 @@
 ''' <summary>
 ''' Answers the message and input boxes that the program opens while a test runs, so that no test
 ''' waits on a dialog. ANSWERS are used in order (a DialogResult or an input text); when they run
-''' out, every box gets OK/Yes. TEXTS keeps what each box said.
+''' out, every box gets OK/Yes. TEXTS keeps what each box said. An input text that is the text of
+''' a button of the form (a SELECTClass list) clicks that button.
 ''' </summary>
 Public Class DIALOGS
     Implements IDisposable
@@ -26,7 +27,10 @@ Public Class DIALOGS
                 If TypeOf A Is String Then TB.Text = A
             Next
             TEXTS.Add(TXT)
-            If TypeOf A Is DialogResult Then
+            Dim BUT = F.Controls.OfType(Of Button).FirstOrDefault(Function(X) TypeOf A Is String AndAlso X.Text = A)
+            If BUT IsNot Nothing Then
+                BUT.PerformClick()
+            ElseIf TypeOf A Is DialogResult Then
                 F.DialogResult = A
             ElseIf FLD IsNot Nothing Then
                 F.DialogResult = If(F.Controls.OfType(Of Button).Any(Function(B) B.Text.Replace("&", "") = "Yes"), DialogResult.Yes, DialogResult.OK)
