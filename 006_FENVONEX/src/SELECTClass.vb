@@ -231,8 +231,9 @@ Public Class SELECTClass
         MYCATEGORY = B.Text
         If MULTISELECT Then
             If MYCATEGORY = "OK" Or MYCATEGORY = "CANCEL" Then
-                ' Hide ends ShowDialog but keeps FRM and its controls for the next call.
-                FRM.Hide()
+                ' Setting DialogResult ends ShowDialog but keeps FRM and its controls for the next
+                ' call (a Hide ends it too, but on Mono leaves the other windows disabled).
+                FRM.DialogResult = DialogResult.OK
             Else
                 If CATS.ContainsKey(MYCATEGORY) Then
                     B.BackColor = NOCOLOR
@@ -243,7 +244,7 @@ Public Class SELECTClass
                 End If
             End If
         Else
-            FRM.Hide()
+            FRM.DialogResult = DialogResult.OK
         End If
     End Sub
     Public Function HInputbox(Titel As String) As String
