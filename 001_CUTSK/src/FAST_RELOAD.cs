@@ -79,7 +79,7 @@ namespace CUTSK
             JAVASCRIPTMERGE.RDBENQ.LOAD(A, false);
             String RSP = G.U.GetMAP("RESPONSDATA_short.TXT", MAP.ENQ);
             String LRSP = G.U.GetMAP("RESPONSDATA_long.TXT", MAP.ENQ);
-            String LAB = G.U.GetMAP("LABELS.TXT", MAP.ENQ);
+            String LAB = G.U.GetMAP("LABELS.txt", MAP.ENQ);
             String Llab = G.U.GetMAP("LONGLABELS.TXT", MAP.ENQ);
             // Builds RDBENQ from the freshly downloaded short and long CSV files plus the label
             // files.

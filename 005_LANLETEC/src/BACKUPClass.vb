@@ -43,33 +43,36 @@ Public Class BACKUPClass
             End If
         End If
 
-        ' Any failure inside the loop ends the whole job, and later surveys are not backed up.
+        ' Any failure inside the loop ends the whole job, and later surveys are not backed up; the
+        ' open survey's SID is put back afterwards.
         ' DoEvents keeps the form repainting between the network calls.
+        Dim OUDSID As String = P.ENQSID
         For Each SID As Object In ENQUETES.Keys
             My.Application.DoEvents()
             G.MAIN.Text = SID & " started"
-            If Not FENVONEX.G.JSON.Contact() Then Exit Sub
+            If Not FENVONEX.G.JSON.Contact() Then Exit For
             P.ENQSID = SID
             CURRENTBACKUPENQMAP = CURRENTBACKUPMAP & "\" & FENVONEX.G.U.GetandCheckCURRENENQ(SID, ENQUETES(SID), CURRENTBACKUPMAINNAME)
             If Not U.DirectoryExists(CURRENTBACKUPENQMAP) Then
                 If Not U.CreateDirectory(CURRENTBACKUPENQMAP, CU.UtilityClass.MAP.STREAMMAP) Then
                     MsgBox("kan " & CURRENTBACKUPENQMAP & "niet maken")
-                    Exit Sub
+                    Exit For
                 End If
             End If
 
             If Not GETRESPONSES_JSON() Then
                 U.ShowAlert("GETRESPONSES_JSON error")
-                Exit Sub
+                Exit For
             End If
             My.Application.DoEvents()
             If Not LOADGROEPEN() Then
                 U.ShowAlert("LOADGROEPEN error")
-                Exit Sub
+                Exit For
             End If
             G.MAIN.Text = SID & " afgewerkt"
             My.Application.DoEvents()
         Next
+        P.ENQSID = OUDSID
     End Sub
 
 
@@ -401,6 +404,8 @@ Public Class BACKUPClass
         ' This path is relative: group folder, then survey folder. The date is kept separately in
         ' P.BACKUPDATUM.
         P.CURRENTENQDIR = GROEP & "\" & ENQ
+        G.MAIN.TASK_JS.RDBTOTAL.LOAD(P.GetFULLNAMEinENQ("RDBTOTAL.XML"), False, "")
+        G.MAIN.TASK_JS.RDBENQ.LOAD(P.GetFULLNAMEinENQ("RDBENQ.XML"), False, "")
         Dim FN As String
         FN = P.GetFULLNAMEinENQ("RESPONSDATA_short.TXT")
         Dim Col1 As Collection = FENVONEX.G.U.ConvertDelimitedCSV(FN)

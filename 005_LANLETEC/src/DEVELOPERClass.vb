@@ -365,6 +365,7 @@ Public Class DEVELOPERClass
                 End If
             Next
             If SPSSVELDEN(ESPS) = 0 Then
+                SW.Close()
                 MsgBox(ESPS & " niet gevonden")
                 Exit Sub
             End If
@@ -397,6 +398,7 @@ Public Class DEVELOPERClass
             EXML = G.MAIN.TASK_JS.RDBTOTAL.D("Toegangscode")
 
             If ESPS <> EXML Then ' twee rijen met toegangscode komen niet overeen
+                SW.Close()
                 MsgBox(ESPS & " en " & EXML & " verschillen")
                 Exit Sub
             End If

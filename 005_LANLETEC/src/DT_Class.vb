@@ -620,12 +620,10 @@ Public Class DT_Class
                 WAARDE = WAARDE.Replace(";", "%C")
 
                 If Not IsNothing(RIJLVLNUMCATINDEX(IRI)) Then
-                    ' The Double conversion uses the current culture, so a dot is turned into a
-                    ' comma first. This assumes a comma decimal separator: "2.5" becomes "2,5" and
-                    ' then 2.5. A value that does not convert, such as an empty cell, raises an
-                    ' exception here.
-                    WAARDE = WAARDE.Replace(".", ",")
-                    Dim DO1 As Double = WAARDE
+                    ' As in the statistics and charts, a comma is turned into a dot and Val reads
+                    ' it whatever the culture: "2,5" and "2.5" give 2.5, and an empty cell gives 0.
+                    WAARDE = WAARDE.Replace(",", ".")
+                    Dim DO1 As Double = Val(WAARDE)
                     WAARDE = FENVONEX.G.XMLPLUS.GetNUMCATIndex(RIJLVLNUMCATINDEX(IRI), DO1)
                 End If
                 If B Then

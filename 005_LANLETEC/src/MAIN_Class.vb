@@ -257,6 +257,9 @@ Public Class MAIN_Class
             TFULL = CU.G.P.GetFULLNAMEinENQ("DRAAITABEL" & I & ".XML")
             If My.Computer.FileSystem.FileExists(TFULL) Then My.Computer.FileSystem.DeleteFile(TFULL)
         Next
+        ' The open table is forgotten, so it is not saved back when another slot is opened.
+        G.DT = New DT_Class
+        UpdateSelectie()
         MEN = MAIN_Class.MENM.PROJECT
         HideAll()
         UpdateTitel()
@@ -321,20 +324,24 @@ Public Class MAIN_Class
                 Dim M As New CUTSK.MERGE
                 M.RELOAD()
                 HideMenu(False)
+                CU.CC.C.POPZANDLOPER(False)
                 gb_DT_WORK.Hide()
             Else
                 ' Each server step returns False on failure. The menu is then restored and the
                 ' load stops, so later steps never run on partial data.
                 If Not G.MAIN_PROJECT.CheckUser Then
                     HideMenu(False)
+                    CU.CC.C.POPZANDLOPER(False)
                     Exit Sub
                 End If
                 If Not G.MAIN_PROJECT.LOADGROEPENifNotLoaded Then
                     HideMenu(False)
+                    CU.CC.C.POPZANDLOPER(False)
                     Exit Sub
                 End If
                 If Not G.MAIN_PROJECT.MENU_LOADresponses Then
                     HideMenu(False)
+                    CU.CC.C.POPZANDLOPER(False)
                     Exit Sub
                 End If
                 ' thereafter : proces responses
@@ -343,6 +350,7 @@ Public Class MAIN_Class
                 butSelectLongData.Show()
                 If Not G.MAIN_PROJECT.MENU_STELVRAGENIN Then
                     HideMenu(False)
+                    CU.CC.C.POPZANDLOPER(False)
                     Exit Sub
                 End If
             End If

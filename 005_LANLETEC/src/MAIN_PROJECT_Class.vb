@@ -157,6 +157,7 @@ Public Class MAIN_PROJECT_Class
 
     Cls.C.POPZANDLOPER(True)
     If Not G.JSON.Contact() Then
+      Cls.C.POPZANDLOPER(False)
       Exit Sub
     End If
     Cls.C.POPZANDLOPER(False)
@@ -319,6 +320,10 @@ Public Class MAIN_PROJECT_Class
       G.P.RESPONSESLOADED = True
       ' When questions are already loaded, scoring is rerun so scores follow the new responses.
       If G.P.VRAGENLOADED Then       ' scor als  start doen 
+        If Not FENVONEX.G.RESPONSESorTOKEN2DB.GetRDB(G.P.GetFULLNAMEinENQ("RESPONSDATA_short.TXT"), G.P.GetFULLNAMEinENQ("RESPONSDATA_long.TXT"), G.P.GetFULLNAMEinENQ("LABELS.txt"), G.MAIN.TASK_JS.RDBENQ, G.P.GetFULLNAMEinENQ("LONGLABELS.TXT")) Then
+          MsgBox(" RDBENQ bestaat niet")
+          Return False
+        End If
         Dim SCORFULL As String = G.U.GetMAP("SCOR_LOCAL.txt", CU.UtilityClass.MAP.PROGRAMDIR)
         Dim MM = G.MAIN.TASK_JS.EVALUATE_SCORING(10000, SCORFULL)
 
@@ -1049,7 +1054,7 @@ Public Class MAIN_PROJECT_Class
       Exit Sub
     End If
 
-    Dim FULLSCOR = G.U.GetMAP("SCOR_LOCAL.txt", CU.UtilityClass.MAP.PROGRAMDIR)
+    Dim FULLSCOR = G.P.GetFULLNAMEinENQ("SCOR_LOCAL.txt")
     Dim MM = G.MAIN.TASK_JS.EVALUATE_SCORING(10000, FULLSCOR)
 
     If MM Then

@@ -92,7 +92,7 @@ namespace CU.Tests
             foreach (string[] KV in new[] { new[] { "SERVERLINK", LINK }, new[] { "USER", "tester" }, new[] { "PASWOORD", G.AES.ENCODEB64("geheim") },
                 new[] { "ENQSID", SID }, new[] { "MERGEKEY", "KEY" }, new[] { "MERGELABEL", LABEL } })
                 G.U.SetT(KV[0], KV[1], true);
-            G.U.WriteText("LABELS.TXT", string.Join("=-\n", ("id token submitdate KEY GESLACHT LEEFTIJD " + COLS).Split(' ')) + "=-\n", UtilityClass.MAP.ENQ);
+            G.U.WriteText("LABELS.txt", string.Join("=-\n", ("id token submitdate KEY GESLACHT LEEFTIJD " + COLS).Split(' ')) + "=-\n", UtilityClass.MAP.ENQ);
             G.U.WriteText("SCOR_LOCAL.txt", "S.STRT(\"RDBENQ\"); while (S.NXT()) {}", UtilityClass.MAP.ENQ);
         }
 

@@ -125,6 +125,16 @@ Public Class DeveloperTests
             CLICK(F, "butSPSSVERGELIJK")
             Assert.Equal("4.3 en 4.25 verschillen", D.TEXTS.Last())
             Assert.Equal("SCORE 4.3 4.25", File.ReadAllLines(LOG).Last())
+            File.WriteAllText(Path.Combine(ENQ, "SPSSVELDEN.txt"), "Q1;GEEN")
+            CLICK(F, "butSPSSVERGELIJK")
+            Assert.Equal("GEEN niet gevonden", D.TEXTS.Last())
+            File.WriteAllText(Path.Combine(ENQ, "SPSSVELDEN.txt"), "Q1;SCORE")
+            File.WriteAllText(DAT, File.ReadAllText(DAT).Replace("BBB", "BBX"))
+            CLICK(F, "butSPSSVERGELIJK")
+            Assert.Equal("BBX en BBB verschillen", D.TEXTS.Last())
+            File.WriteAllText(DAT, File.ReadAllText(DAT).Replace("BBX", "BBB").Replace("4.3", "4.25"))
+            CLICK(F, "butSPSSVERGELIJK")
+            Assert.StartsWith("ok: 9", D.TEXTS.Last())
         End Using
     End Sub
 

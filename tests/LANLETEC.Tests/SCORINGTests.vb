@@ -114,19 +114,28 @@ Public Class SCORINGTests
     End Sub
 
     <Fact>
-    Public Sub LoadingDataAgainAfterVerder_Rescores()
-        Using S As New SURVEYSERVER()
+    Public Sub LoadingDataAgainAfterVerder_RescoresTheNewResponses()
+        Dim DATA = Path.Combine(Path.GetTempPath(), "SCORDATA_" & Path.GetRandomFileName())
+        My.Computer.FileSystem.CopyDirectory(SURVEYSERVER.DATA, DATA)
+        Using S As New SURVEYSERVER(3, DATA)
             LOAD(S)
             STEMMING()
             Using New DIALOGS()
                 G.MAIN_PROJECT.butVERDER()
             End Using
-            File.Delete(G.P.GetFULLNAMEinENQ("RDBTOTAL.XML"))
+            Dim F = Path.Combine(DATA, "surveys", "123456.json")
+            Dim L = File.ReadAllLines(F)
+            Dim I = Array.FindIndex(L, Function(X) X.Contains("""K001"""))
+            L(I) = L(I).Replace("""STEM[SQ001]"": ""2""", """STEM[SQ001]"": ""5""").Replace("""ENERGIE[SQ004]"": ""4""", """ENERGIE[SQ004]"": ""1""")
+            File.WriteAllLines(F, L)
             Using D As New DIALOGS()
                 Assert.True(G.MAIN_PROJECT.MENU_LOADresponses())
                 Assert.Contains("SCORING updated", D.TEXTS)
             End Using
-            Assert.True(File.Exists(G.P.GetFULLNAMEinENQ("RDBTOTAL.XML")))
+            Dim T As New CU.CU_SD
+            T.LOAD(G.P.GetFULLNAMEinENQ("RDBTOTAL.XML"), False, "")
+            T.SELECTROW(0)    ' K001 now: STEM 5 3 4 2, ENERGIE 3 2 3 1
+            Assert.Equal({"14", Format(3.5, "0.00"), Format(22.5, "0.00"), "9"}, {T.D("STEM_TOT"), T.D("STEM_GEM"), T.D("ENERGIE_GEM10"), T.D("STEM_DEC")})
         End Using
     End Sub
 

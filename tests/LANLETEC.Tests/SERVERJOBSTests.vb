@@ -66,6 +66,12 @@ Public Class SERVERJOBSTests
             End Using
             Assert.False(P.USERISOK)
             Assert.Equal(1, CU.G.LOGINERRORCNT)
+            Assert.False(CU.CC.C.ZANDLOPERFRM.Visible)
+            Using D As New DIALOGS()
+                LANLETEC.G.MAIN.GetType().GetMethod("M_PROJECT_LOADDATA_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(LANLETEC.G.MAIN, {Nothing, EventArgs.Empty})
+                Assert.Equal({" user/paswoord is nog niet ingesteld"}, D.TEXTS)
+            End Using
+            Assert.False(CU.CC.C.ZANDLOPERFRM.Visible)
             Using D As New DIALOGS(CObj({"tester", "geheim"}))
                 LANLETEC.G.MAIN_PROJECT.ChangeUser()
                 Assert.Contains("gebruikersnaam en paswoord is gevalideerd", D.TEXTS)
@@ -188,9 +194,11 @@ Public Class SERVERJOBSTests
     Public Sub Backup_CreatesTheChosenSurveys_AndSelectLoadsTheBackupGroups()
         Using S As New SURVEYSERVER()
             Dim ROOT = START(S.LINK)
+            PROJECT("654321", "Welzijn nameting")
             Using D As New DIALOGS("j", "n")
                 LANLETEC.G.BACKUP.BACKUPjob()
             End Using
+            Assert.Equal("654321", P.ENQSID)
             Dim DATUM = Format(Now, "yyyyMMdd")
             Dim USERDIR = Directory.GetDirectories(Path.Combine(ROOT, "BACKUPS", DATUM)).Single()
             Dim ENQDIR = Directory.GetDirectories(USERDIR).Single()
@@ -204,6 +212,34 @@ Public Class SERVERJOBSTests
             Assert.Equal(Path.GetFileName(USERDIR) & "\" & Path.GetFileName(ENQDIR), P.CURRENTENQDIR)
             Assert.Equal("-", LANLETEC.G.MAIN_PROJECT.LABELS("ENERGIE[SQ004]"))
             Assert.Equal({"", "Identificatie", "Stemming", "Afsluiting"}, GRID().Rows.Cast(Of DataGridViewRow).Select(Function(R) CStr(R.Cells(0).Value)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Backup_VerderOnTheSelectedBackup_ScoresItThereAndLeavesTheOpenProject()
+        Using S As New SURVEYSERVER()
+            Dim ROOT = START(S.LINK)
+            PROJECT("654321", "Welzijn nameting")
+            Dim LIVE = P.GetFULLNAMEinENQ("")
+            LANLETEC.G.MAIN.TASK_JS.RDBTOTAL.LOAD(LIVE & "RDBTOTAL.XML", False, "")
+            LANLETEC.G.MAIN.TASK_JS.RDBENQ.LOAD(LIVE & "RDBENQ.XML", False, "")
+            Using D As New DIALOGS("j", "n")
+                LANLETEC.G.BACKUP.BACKUPjob()
+            End Using
+            Dim USERDIR = Directory.GetDirectories(Path.Combine(ROOT, "BACKUPS", Format(Now, "yyyyMMdd"))).Single()
+            Using D As New DIALOGS(Format(Now, "yyyyMMdd"), Path.GetFileName(USERDIR), Path.GetFileName(Directory.GetDirectories(USERDIR).Single()))
+                LANLETEC.G.BACKUP.Selectjob()
+            End Using
+            Using D As New DIALOGS("STEMMING", "OK")
+                LANLETEC.G.MAIN_PROJECT.GROEPEN_CellClick(2, 1)
+            End Using
+            Using D As New DIALOGS()
+                LANLETEC.G.MAIN_PROJECT.butVERDER()
+                Assert.DoesNotContain("no SCORING do START/RESET", D.TEXTS)
+            End Using
+            Assert.Equal(8, LANLETEC.G.MAIN.TASK_JS.RDBTOTAL.ROWS())
+            Assert.True(File.Exists(P.GetFULLNAMEinENQ("RDBTOTAL.XML")))
+            Assert.Empty(Directory.GetFileSystemEntries(LIVE))
         End Using
     End Sub
 

@@ -16,7 +16,7 @@ Public Class SelectieTests
         LANLETEC.G.MYROOTMAP = ROOT : CU.G.ROOTDIR = ROOT
         CU.G.P.ENQNAME = "DEMO" : CU.G.P.ENQSID = "0" : CU.G.P.CURRENTENQDIR = "DEMO"
         Dim R = ""
-        For Each L In {"1,M,15,2,3", "2,V,25,4,1", "3,M,35,1,1", "4,V,45,3,4", "5,M,70,5,5", "6,V,22,2,2"}
+        For Each L In {"1,M,15,2,3", "2,V,24.5,4,1", "3,M,35,1,1", "4,V,45,3,4", "5,M,70,5,5", "6,V,,2,2"}
             Dim A = L.Split(","c)
             R &= $"<R N1=""{A(0)}"" N2=""{A(1)}"" N3=""{A(2)}"" N4=""{A(3)}"" N5=""{A(4)}"" N6=""{CInt(A(3)) + CInt(A(4))}"" />"
         Next
@@ -155,9 +155,9 @@ Public Class SelectieTests
         HEADER(0, "Categorie / data", "Selecteer categorieen")
         Assert.Equal({"LEEFTIJD: categorieën|Q1:Aantal", "1(-1000-1000)|6"}, GRID())
         HEADER(0, "Leeftijd categorien", "OK")
-        Assert.Equal({"1(0-11)|Geen items", "2(11-20)|1", "3(20-30)|2", "4(30-65)|2", "5(65-110)|1"}, GRID().Skip(1))
+        Assert.Equal({"1(0-11)|Geen items", "2(11-20)|1", "3(20-30)|1", "4(30-65)|2", "5(65-110)|1"}, GRID().Skip(1))
         HEADER(0, "Pas waarden aan", DialogResult.Yes, "0TOT25;25TOT110", "OK")
-        Assert.Equal({"1(0-25)|3", "2(25-110)|3"}, GRID().Skip(1))
+        Assert.Equal({"1(0-25)|2", "2(25-110)|3"}, GRID().Skip(1))
         Assert.Equal("0TOT25;25TOT110", FENVONEX.G.U.NUMCATS("LEEFTIJD"))
     End Sub
 
@@ -283,10 +283,11 @@ Public Class SelectieTests
     Public Sub SelectieAndProjectMenus_PreviousVersion_KeyLabel_TabulaRasa_Afsluiten()
         START()
         File.WriteAllText(Path.Combine(ENQ, "HISTORY", "240101120000_RDBTOTAL.XML"), "")
-        Using D As New DIALOGS("240101120000", "tok", "lab")
+        Using D As New DIALOGS("240101120000", "tok", "lab", "Per geslacht")
             MENU("M_PROJECT_OLDVERSION").PerformClick()
             MENU("M_SELECTIE_KEY").PerformClick()
             MENU("M_SELECTIE_LABEL").PerformClick()
+            LANLETEC.G.DT.butNAAM()
         End Using
         Assert.Equal("240101120000", CU.G.P.PREV_RDBTOTAL_DATE)
         Assert.Equal("Selecteer vorige om te vergelijken (240101120000)", MENU("M_PROJECT_OLDVERSION").Text)
@@ -297,6 +298,11 @@ Public Class SelectieTests
             MENU("M_PROJECTEN_TABULARASA").PerformClick()
         End Using
         Assert.Equal({"RDBTOTAL.XML"}, Directory.GetFiles(ENQ).Select(Function(F) Path.GetFileName(F)))
+        Assert.Equal("Selectie1", MENU("M_SELECTIE_GO1").Text)
+        Using D As New DIALOGS()
+            LANLETEC.G.DT.M_SELECTIE_GO(2)
+        End Using
+        Assert.False(File.Exists(Path.Combine(ENQ, "DRAAITABEL1.XML")))
         Using D As New DIALOGS(DialogResult.No, DialogResult.Yes)
             MENU("MH_QUIT").PerformClick()
             Assert.False(LANLETEC.G.MAIN.IsDisposed)
