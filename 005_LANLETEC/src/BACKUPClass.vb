@@ -73,6 +73,7 @@ Public Class BACKUPClass
             My.Application.DoEvents()
         Next
         P.ENQSID = OUDSID
+        G.MAIN.UpdateTitel()
     End Sub
 
 

@@ -199,6 +199,7 @@ Public Class SERVERJOBSTests
                 LANLETEC.G.BACKUP.BACKUPjob()
             End Using
             Assert.Equal("654321", P.ENQSID)
+            Assert.StartsWith("Welzijn nameting(654321)", LANLETEC.G.MAIN.Text)
             Dim DATUM = Format(Now, "yyyyMMdd")
             Dim USERDIR = Directory.GetDirectories(Path.Combine(ROOT, "BACKUPS", DATUM)).Single()
             Dim ENQDIR = Directory.GetDirectories(USERDIR).Single()
