@@ -350,7 +350,6 @@ Public Class MAIN_Class
                 butSelectLongData.Show()
                 If Not G.MAIN_PROJECT.MENU_STELVRAGENIN Then
                     HideMenu(False)
-                    CU.CC.C.POPZANDLOPER(False)
                     Exit Sub
                 End If
             End If
