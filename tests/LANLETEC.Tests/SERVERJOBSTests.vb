@@ -191,10 +191,13 @@ Public Class SERVERJOBSTests
     End Sub
 
     <Fact>
-    Public Sub Backup_CreatesTheChosenSurveys_AndSelectLoadsTheBackupGroups()
+    Public Sub Backup_CreatesTheChosenSurveys_SelectLoadsTheBackup_AndVerderScoresItThere()
         Using S As New SURVEYSERVER()
             Dim ROOT = START(S.LINK)
             PROJECT("654321", "Welzijn nameting")
+            Dim LIVE = P.GetFULLNAMEinENQ("")
+            LANLETEC.G.MAIN.TASK_JS.RDBTOTAL.LOAD(LIVE & "RDBTOTAL.XML", False, "")
+            LANLETEC.G.MAIN.TASK_JS.RDBENQ.LOAD(LIVE & "RDBENQ.XML", False, "")
             Using D As New DIALOGS("j", "n")
                 LANLETEC.G.BACKUP.BACKUPjob()
             End Using
@@ -213,24 +216,6 @@ Public Class SERVERJOBSTests
             Assert.Equal(Path.GetFileName(USERDIR) & "\" & Path.GetFileName(ENQDIR), P.CURRENTENQDIR)
             Assert.Equal("-", LANLETEC.G.MAIN_PROJECT.LABELS("ENERGIE[SQ004]"))
             Assert.Equal({"", "Identificatie", "Stemming", "Afsluiting"}, GRID().Rows.Cast(Of DataGridViewRow).Select(Function(R) CStr(R.Cells(0).Value)))
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub Backup_VerderOnTheSelectedBackup_ScoresItThereAndLeavesTheOpenProject()
-        Using S As New SURVEYSERVER()
-            Dim ROOT = START(S.LINK)
-            PROJECT("654321", "Welzijn nameting")
-            Dim LIVE = P.GetFULLNAMEinENQ("")
-            LANLETEC.G.MAIN.TASK_JS.RDBTOTAL.LOAD(LIVE & "RDBTOTAL.XML", False, "")
-            LANLETEC.G.MAIN.TASK_JS.RDBENQ.LOAD(LIVE & "RDBENQ.XML", False, "")
-            Using D As New DIALOGS("j", "n")
-                LANLETEC.G.BACKUP.BACKUPjob()
-            End Using
-            Dim USERDIR = Directory.GetDirectories(Path.Combine(ROOT, "BACKUPS", Format(Now, "yyyyMMdd"))).Single()
-            Using D As New DIALOGS(Format(Now, "yyyyMMdd"), Path.GetFileName(USERDIR), Path.GetFileName(Directory.GetDirectories(USERDIR).Single()))
-                LANLETEC.G.BACKUP.Selectjob()
-            End Using
             Using D As New DIALOGS("STEMMING", "OK")
                 LANLETEC.G.MAIN_PROJECT.GROEPEN_CellClick(2, 1)
             End Using
@@ -239,7 +224,7 @@ Public Class SERVERJOBSTests
                 Assert.DoesNotContain("no SCORING do START/RESET", D.TEXTS)
             End Using
             Assert.Equal(8, LANLETEC.G.MAIN.TASK_JS.RDBTOTAL.ROWS())
-            Assert.True(File.Exists(P.GetFULLNAMEinENQ("RDBTOTAL.XML")))
+            Assert.True(File.Exists(Path.Combine(ENQDIR, "RDBTOTAL.XML")))
             Assert.Empty(Directory.GetFileSystemEntries(LIVE))
         End Using
     End Sub
