@@ -32,6 +32,7 @@ Public Class BACKUPClass
             End If
         End If
         ENQUETES = G.MAIN_PROJECT.ReloadProjecten4BACKUP()
+        If ENQUETES Is Nothing Then Exit Sub
         CURRENTBACKUPMAINNAME = FENVONEX.G.U.GetandCheckCURRENTUSER()
         ' An empty user name ends the job before any survey is touched.
         If CURRENTBACKUPMAINNAME = "" Then Exit Sub

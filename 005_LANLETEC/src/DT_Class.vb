@@ -168,8 +168,8 @@ Public Class DT_Class
 
 
         ' Each step reads what the one before built. A failure stops here and leaves the screen as
-        ' far as it got.
-        If Not LoadDraaitabelData(NUMMER) Then Exit Sub
+        ' far as it got; a table whose load stopped is not saved back when the next one opens.
+        If Not LoadDraaitabelData(NUMMER) Then CURRENTNUMMER = -1 : Exit Sub
         If Not LoadorReloadDraaitabelData_RIJLABELS() Then Exit Sub
         If Not LoadorReloadDraaitabelLB1andFillCTREE() Then Exit Sub
         LoadorReload_RIJLABELS_KOLOMMEN()

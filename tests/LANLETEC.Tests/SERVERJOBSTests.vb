@@ -198,12 +198,19 @@ Public Class SERVERJOBSTests
             Dim LIVE = P.GetFULLNAMEinENQ("")
             LANLETEC.G.MAIN.TASK_JS.RDBTOTAL.LOAD(LIVE & "RDBTOTAL.XML", False, "")
             LANLETEC.G.MAIN.TASK_JS.RDBENQ.LOAD(LIVE & "RDBENQ.XML", False, "")
+            Dim DATUM = Format(Now, "yyyyMMdd")
+            P.USERISOK = False
+            Using D As New DIALOGS()
+                LANLETEC.G.BACKUP.BACKUPjob()
+                Assert.Equal({" user/paswoord is nog niet ingesteld"}, D.TEXTS)
+            End Using
+            Assert.Empty(Directory.GetDirectories(Path.Combine(ROOT, "BACKUPS", DATUM)))
+            P.USERISOK = True
             Using D As New DIALOGS("j", "n")
                 LANLETEC.G.BACKUP.BACKUPjob()
             End Using
             Assert.Equal("654321", P.ENQSID)
             Assert.StartsWith("Welzijn nameting(654321)", LANLETEC.G.MAIN.Text)
-            Dim DATUM = Format(Now, "yyyyMMdd")
             Dim USERDIR = Directory.GetDirectories(Path.Combine(ROOT, "BACKUPS", DATUM)).Single()
             Dim ENQDIR = Directory.GetDirectories(USERDIR).Single()
             Assert.EndsWith("_tester_123456_Welzijn_voormeting", ENQDIR)

@@ -301,8 +301,9 @@ Public Class SelectieTests
         Assert.Equal("Selectie1", MENU("M_SELECTIE_GO1").Text)
         Using D As New DIALOGS()
             LANLETEC.G.DT.M_SELECTIE_GO(2)
+            LANLETEC.G.DT.M_SELECTIE_GO(1)
         End Using
-        Assert.False(File.Exists(Path.Combine(ENQ, "DRAAITABEL1.XML")))
+        Assert.Empty(Directory.GetFiles(ENQ, "DRAAITABEL*.XML"))
         Using D As New DIALOGS(DialogResult.No, DialogResult.Yes)
             MENU("MH_QUIT").PerformClick()
             Assert.False(LANLETEC.G.MAIN.IsDisposed)
