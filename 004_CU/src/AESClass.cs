@@ -25,7 +25,7 @@ namespace CU
                 AES.Mode = CipherMode.ECB;
 
                 ICryptoTransform DESEncrypter = AES.CreateEncryptor();
-                byte[] Buffer = ASCIIEncoding.ASCII.GetBytes(input);
+                byte[] Buffer = Encoding.UTF8.GetBytes(input);
                 encrypted = Convert.ToBase64String(DESEncrypter.TransformFinalBlock(Buffer, 0, Buffer.Length));
                 return encrypted;
             }
@@ -56,7 +56,7 @@ namespace CU
 
                 ICryptoTransform DESDecrypter = AES.CreateDecryptor();
                 byte[] Buffer = Convert.FromBase64String(input);
-                decrypted = ASCIIEncoding.ASCII.GetString(DESDecrypter.TransformFinalBlock(Buffer, 0, Buffer.Length));
+                decrypted = Encoding.UTF8.GetString(DESDecrypter.TransformFinalBlock(Buffer, 0, Buffer.Length));
                 return decrypted;
             }
             catch (Exception ex)

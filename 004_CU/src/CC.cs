@@ -152,6 +152,7 @@ namespace CU
 
                 string PNG = Application.StartupPath + "/zandloper.png";
                 Image image = new Bitmap(PNG);
+                if (ZANDLOPERFRM.BackgroundImage != null) ZANDLOPERFRM.BackgroundImage.Dispose();
                 ZANDLOPERFRM.BackgroundImage = image;
                 ZANDLOPERFRM.BackgroundImageLayout = ImageLayout.Stretch;
 

@@ -30,7 +30,7 @@ namespace CU
         {
             FN = FN_;
             MAINKEY = MAINKEY_;
-            C.Clear(); V.Clear(); K2X.Clear();
+            C.Clear(); V.Clear(); K2X.Clear(); KEY2INDEX.Clear();
             
             if ((!System.IO.File.Exists(FN)) | ForceEmpty)
             {
@@ -114,7 +114,7 @@ namespace CU
             string M = @"<?xml version=""1.0""?><!DOCTYPE XML[]><XML></XML>";
             SOURCE.LoadXml(M);
             ROOT = SOURCE.DocumentElement;
-            C.Clear(); V.Clear(); K2X.Clear();
+            C.Clear(); V.Clear(); K2X.Clear(); KEY2INDEX.Clear();
             XmlElement X = SOURCE.CreateElement("V");
             ROOT.AppendChild(X);
             VXML = X;

@@ -30,6 +30,7 @@ namespace CU
             zip.StartInfo = pi;
             zip.Start();
             zip.WaitForExit();
+            zip.Dispose();
 
             string TEMPDIR = G.U.GetMAP("ZIP", UtilityClass.MAP.TEMP);
 
@@ -91,7 +92,8 @@ namespace CU
 
             if (COL.ChildNodes.Count == 0) { return "###LEEG"; }
 
-            XmlElement Value = (XmlElement)COL.ChildNodes.Item(0);
+            // a formula cell holds <f> before its computed <v>
+            XmlElement Value = COL["v"] ?? (XmlElement)COL.ChildNodes.Item(0);
 
             if (COL.HasAttribute("t"))
             {
@@ -104,7 +106,7 @@ namespace CU
 
                 if (T != "s")
                 {
-                    return "vreemde s";
+                    return Value.InnerText;
                 }
 
 
@@ -125,10 +127,10 @@ namespace CU
                 Value = (XmlElement)SharedStrings_sst.ChildNodes.Item(KEY);
 
                 // and locate the path to the value of the string
+                // (a text with mixed formatting has one <r> run per part; <rPh> is a phonetic reading)
 
-                Value = (XmlElement)Value.ChildNodes.Item(0);
-
-               T = Value.InnerText;
+               T = "";
+               foreach (XmlNode RUN in Value.ChildNodes) { if (RUN.LocalName != "rPh") T += RUN.InnerText; }
 
                return T;
 
@@ -163,6 +165,14 @@ namespace CU
                 {
 
                     //verwerk elke k(olom
+
+                    // an empty cell is left out of the file: the column comes from the reference, e.g. C8
+                    if (COL.HasAttribute("r"))
+                    {
+                        CNTCOL = 0;
+                        foreach (char L in COL.GetAttribute("r")) { if (char.IsLetter(L)) CNTCOL = CNTCOL * 26 + L - 'A' + 1; }
+                        CNTCOL--;
+                    }
 
                     if (KEYS.ContainsKey(CNTCOL))
                     {

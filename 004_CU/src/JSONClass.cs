@@ -54,9 +54,10 @@ namespace CU
 
 
 
+            WebResponse response1 = null;
             try
             {
-                WebResponse response1 = httpWebRequest.GetResponse();
+                response1 = httpWebRequest.GetResponse();
                 response = ((HttpWebResponse)response1).StatusDescription;
 
                 // Get the stream containing content returned by the server.
@@ -69,6 +70,7 @@ namespace CU
                 if (RESULT == "0")
                 {
                     response = "ERROR Login Failed";
+                    response1.Close();
                     return response;
                 }
 
@@ -84,6 +86,7 @@ namespace CU
             }
             catch (Exception ex)
             {
+                if (response1 != null) response1.Close();
                 G.U.ShowAlert(ex.Message);
 
                 return "ERROR";

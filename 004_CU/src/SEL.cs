@@ -70,6 +70,7 @@ namespace CU
 
             FRM.Text = MES;
             FRM.Height = (ANSWERS.Count + CNTROWSXSIX) * HEIGHTR + 40;
+            foreach (Control CT in FRM.Controls.Cast<Control>().ToList()) { CT.Dispose(); }
             FRM.Controls.Clear();
 
             if (FRM.Height > Screen.PrimaryScreen.Bounds.Height * 0.9)
@@ -263,6 +264,7 @@ namespace CU
 
             FRM.Text = MES;
             FRM.Height = (C.Length + CNTROWSXSIX) * HEIGHTR + 40;
+            foreach (Control CT in FRM.Controls.Cast<Control>().ToList()) { CT.Dispose(); }
             FRM.Controls.Clear();
 
             if (FRM.Height > Screen.PrimaryScreen.Bounds.Height * 0.9)
@@ -340,7 +342,7 @@ namespace CU
             MYCATEGORY = "CANCEL";
             FRM.ShowDialog(G.MYMAIN);
 
-            if (MYCATEGORY == "CANCEL") {  return ""; }
+            if (MYCATEGORY == "CANCEL" || (MULTISELECT && MYCATEGORY != "OK")) {  return ""; }
             else if (MYCATEGORY == "OK" && MULTISELECT)
             {
                 
@@ -550,6 +552,7 @@ namespace CU
 
             FRM.Text = TITEL;
             FRM.Height = (COL1.Count + 10) * HEIGHTR + 40;
+            foreach (Control CT in FRM.Controls.Cast<Control>().ToList()) { CT.Dispose(); }
             FRM.Controls.Clear();
             BUTSL.Clear();
 
@@ -696,7 +699,7 @@ namespace CU
             FRM.ShowDialog();
 
 
-            if (MYCATEGORY == "CANCEL") { return false; }
+            if (MYCATEGORY == "CANCEL") { COL2.RemoveRange(COL1.Count - TOADD, TOADD); return false; }
             else if (MYCATEGORY == "OK")
             {
                 // zet nu alle elementen van de buestrings verder over naar col2
@@ -708,7 +711,7 @@ namespace CU
 
                 return true;
             }
-            else { return false; }
+            else { COL2.RemoveRange(COL1.Count - TOADD, TOADD); return false; }
 
 
 
@@ -762,6 +765,7 @@ namespace CU
             {
                 b.Text = BUTSL[FIRSTINDEX].Text;
                 BUTSL[FIRSTINDEX].Text = W;
+                FIRSTINDEX = -1;
                 return;
             }
             

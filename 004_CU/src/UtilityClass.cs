@@ -242,11 +242,10 @@ namespace CU
  
             try
             {
-                StreamWriter writer = new StreamWriter(START_PATH);
-
-                writer.Write(DATA);
-
-                writer.Close();
+                using (StreamWriter writer = new StreamWriter(START_PATH))
+                {
+                    writer.Write(DATA);
+                }
                 return true;
 
             }
@@ -326,7 +325,7 @@ namespace CU
 
             if (IsLocal)
             {
-                
+                if (G.P.CURRENTENQDIR == "") return "";
                 A = G.ROOTDIR + @"\ENQUETES\" + G.P.CURRENTENQDIR + @"\" + @"PARAMETERS\" + KEY;
 
                 if (!DirectoryExists(G.ROOTDIR + @"\ENQUETES\" + G.P.CURRENTENQDIR + @"\" + @"PARAMETERS")) CreateDirectory(G.ROOTDIR + @"\ENQUETES\" + G.P.CURRENTENQDIR + @"\" + @"PARAMETERS");
@@ -480,8 +479,8 @@ namespace CU
         public string SEND_COMMAND(string MYCOMMAND)
         {
             string T = "";
-            System.Net.WebClient CC = new System.Net.WebClient();
-            T = CC.DownloadString(MYCOMMAND);
+            using (System.Net.WebClient CC = new System.Net.WebClient())
+                T = CC.DownloadString(MYCOMMAND);
             return T;
         }
         public void LOG_Open()
@@ -502,7 +501,7 @@ namespace CU
         }
         public void DumpData(string Data, string Label)
         {
-            WriteText(G.ROOTDIR + @"\temp\" + Label, Data);
+            WriteText(Label, Data, MAP.TEMP);
 
         }
         /// <summary>

@@ -28,7 +28,7 @@ namespace CU.Tests
                 MENU(F, "M_LIJSTEN_OPEN_Click");
                 Assert.Equal("USER", T[0, 0].Value);
                 T[1, 0].Value = "EMAIL";
-                T[0, 1].Value = "an";
+                T[0, 1].Value = "Zoë";
                 T[1, 1].Value = "an.peeters@example.org";
                 MENU(F, "M_LIJSTEN_OPEN_Click");
                 MENU(F, "M_LIJSTEN_CLOSE_Click");
@@ -44,7 +44,7 @@ namespace CU.Tests
                 Assert.Contains("an.peeters@example.org", G.AES.DECODEB64(V));
                 MENU(F, "M_LIJSTEN_OPEN_Click");
                 Assert.Equal("EMAIL", T[1, 0].Value);
-                Assert.Equal("an", T[0, 1].Value);
+                Assert.Equal("Zoë", T[0, 1].Value);
                 Assert.Equal(new[] { "lijst staat al open", "lijst staat NIET open" }, D.TEXTS);
             }
         }
