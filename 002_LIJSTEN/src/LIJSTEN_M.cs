@@ -106,7 +106,13 @@ namespace LIJSTEN
             // chosen file itself.
             G.E.GetSheet(xlsxfile, G.U.GetI("LIJSTEN_SHEET", false));
             SortedList<int, string> SL = new SortedList<int, string>();
-            // SortedList.Add throws if the token and e-mail column numbers are equal.
+            // SortedList.Add throws if the token and e-mail column numbers are equal, so equal
+            // numbers stop the import here.
+            if (G.U.GetI("LIJSTEN_TOKENCOL", false) == G.U.GetI("LIJSTEN_EMAILCOL", false))
+            {
+                G.U.ShowAlert("Token kolom en Email kolom hebben hetzelfde nummer");
+                return;
+            }
             SL.Add(G.U.GetI("LIJSTEN_TOKENCOL", false), "TOKEN");
             SL.Add(G.U.GetI("LIJSTEN_EMAILCOL", false), "EMAIL");
 
@@ -116,6 +122,7 @@ namespace LIJSTEN
             // The grid gets five spare rows beyond the sheet data. Data starts at row 1, leaving
             // row 0 free as a header.
             TABEL.RowCount = CUSD.ROWS() + 5;
+            ROWMAX = TABEL.RowCount;
             TABEL.ColumnCount = 5;
             TABEL.ColumnHeadersVisible = false;
             TABEL.EditMode = DataGridViewEditMode.EditProgrammatically;
@@ -179,8 +186,9 @@ namespace LIJSTEN
             else
             {
                 // The grid is saved before it is hidden, and the state is cleared after that,
-                // because UPDATE returns at once when ISOPEN is false.
-                UPDATE();
+                // because UPDATE returns at once when ISOPEN is false. A refused save leaves the
+                // list open.
+                if (!UPDATE()) return;
 
                 ISOPEN = false;
                 TABEL.Hide();
@@ -264,9 +272,11 @@ namespace LIJSTEN
         }
 
 
-        void UPDATE()
+        bool UPDATE()
         {
-            if (!ISOPEN) return;
+            if (!ISOPEN) return false;
+            // A cell still being typed in is committed first, so its text is saved too.
+            TABEL.EndEdit();
 
             int r, c;
             string line = "";
@@ -281,7 +291,7 @@ namespace LIJSTEN
             if (line.Trim() == "")
             {
                 G.U.ShowAlert("header is leeg");
-                return;
+                return false;
             }
 
             // The document is rebuilt from the grid on every save rather than edited in place, so
@@ -299,8 +309,8 @@ namespace LIJSTEN
                 item.SetAttribute("NAAM", line);
             }
 
-            // Only ROWMAX rows are saved, fixed when the list was opened as child count plus 50.
-            // Rows added later, or extra rows left by an Excel import, are not written.
+            // Only ROWMAX rows are saved: the grid's row count, set when the list was opened (child
+            // count plus 50) or refilled by an Excel import.
             for (r = 1; r < ROWMAX; r++)
             {
                 line = "";
@@ -334,6 +344,7 @@ namespace LIJSTEN
                 line = G.AES.ENCODEB64(line);
             }
             G.U.SetT("USERS", line, false);
+            return true;
         }
 
 
@@ -343,8 +354,8 @@ namespace LIJSTEN
             string N = G.U.GetInputBox(G.U.GetI("LIJSTEN_TOKENCOL", false).ToString(), "Geef de nummer van de token kolom in uw .xlsx(excel) file (eerste is 0)");
             if (N == "") return;
 
-            // int.Parse throws on any non-numeric input. Only an empty answer cancels.
-            int things = int.Parse(N);
+            // A non-numeric answer cancels as an empty one does.
+            if (!int.TryParse(N, out int things)) return;
 
             G.U.SetI("LIJSTEN_TOKENCOL", things, false);
 
@@ -355,7 +366,7 @@ namespace LIJSTEN
         {
             string N = G.U.GetInputBox(G.U.GetI("LIJSTEN_EMAILCOL", false).ToString(), "Geef de nummer van de Email kolom in uw .xlsx(excel) file (eerste is 0)");
             if (N == "") return;
-            int things = int.Parse(N);
+            if (!int.TryParse(N, out int things)) return;
 
             G.U.SetI("LIJSTEN_EMAILCOL", things, false);
             MENUupdate();
@@ -367,7 +378,7 @@ namespace LIJSTEN
             // This prompt says sheets start at 1, while the menu text set up for this item says 0.
             string N = G.U.GetInputBox(G.U.GetI("LIJSTEN_SHEET", false).ToString(), "Geef de nummer van de Sheet in de EXCEL file (start van 1)");
             if (N == "") return;
-            int things = int.Parse(N);
+            if (!int.TryParse(N, out int things)) return;
 
             G.U.SetI("LIJSTEN_SHEET", things, false);
             MENUupdate();

@@ -30,6 +30,9 @@ namespace CU.Tests
                 T[1, 0].Value = "EMAIL";
                 T[0, 1].Value = "an";
                 T[1, 1].Value = "an.peeters@example.org";
+                T.CurrentCell = T[2, 1];
+                T.BeginEdit(true);
+                T.EditingControl.Text = "tok1";
                 MENU(F, "M_LIJSTEN_OPEN_Click");
                 MENU(F, "M_LIJSTEN_CLOSE_Click");
                 Assert.StartsWith("<?xml version=\"1.0\"?>", G.U.GetT("USERS"));
@@ -45,6 +48,7 @@ namespace CU.Tests
                 MENU(F, "M_LIJSTEN_OPEN_Click");
                 Assert.Equal("EMAIL", T[1, 0].Value);
                 Assert.Equal("an", T[0, 1].Value);
+                Assert.Equal("tok1", T[2, 1].Value);
                 Assert.Equal(new[] { "lijst staat al open", "lijst staat NIET open" }, D.TEXTS);
             }
         }
@@ -56,18 +60,30 @@ namespace CU.Tests
             string FN = Path.Combine(ROOTDIR, "lijst.xlsx");
             EXCELTests.MakeWorkbook(FN, new[] { "NAAM", "TOKEN", "EMAIL" }, new[] { "An", "tok1", "an.peeters@example.org" });
             G.U.SetT("LIJSTEN_EXCELFILE", FN);
+            G.U.SetT("USERS", "");
             LIJSTEN_M F = new LIJSTEN_M();
             DataGridView T = F.Controls.OfType<DataGridView>().First();
-            using (DIALOGS D = new DIALOGS("1", "2", "1"))
+            using (DIALOGS D = new DIALOGS("x", "1", "1", "1", DialogResult.OK, "2"))
             {
+                MENU(F, "M_SETUP_TOKENCOL_Click");
                 MENU(F, "M_SETUP_TOKENCOL_Click");
                 MENU(F, "M_SETUP_EMAILCOL_Click");
                 MENU(F, "M_SETUP_SHEETNR_Click");
                 MENU(F, "M_LIJSTEN_IMPORTEXCEL_Click");
-                Assert.Equal("gedaan", D.TEXTS[3]);
+                Assert.Equal("Token kolom en Email kolom hebben hetzelfde nummer", D.TEXTS[4]);
+                MENU(F, "M_SETUP_EMAILCOL_Click");
+                MENU(F, "M_LIJSTEN_OPEN_Click");
+                MENU(F, "M_LIJSTEN_IMPORTEXCEL_Click");
+                Assert.Equal("an.peeters@example.org", T[1, 2].Value);
+                Assert.Equal("tok1", T[2, 2].Value);
+                // The imported rows stay open while the header is blank, and are saved once it is filled.
+                MENU(F, "M_LIJSTEN_CLOSE_Click");
+                MENU(F, "M_LIJSTEN_OPEN_Click");
+                T[0, 0].Value = "NR";
+                MENU(F, "M_LIJSTEN_CLOSE_Click");
+                Assert.Equal(new[] { "gedaan", "header is leeg", "lijst staat al open" }, D.TEXTS.Skip(6));
             }
-            Assert.Equal("an.peeters@example.org", T[1, 2].Value);
-            Assert.Equal("tok1", T[2, 2].Value);
+            Assert.Contains("an.peeters@example.org", G.U.GetT("USERS"));
         }
     }
 }
