@@ -107,7 +107,13 @@ namespace CUTSK
             G.E.GetSheet(X, G.U.GetI("LIJSTEN_SHEET", false));
             CU_SD S1;
             SortedList<int, String> A1 = new SortedList<int, string>();
-            // Adding to SortedList throws if both settings give the same column number.
+            // Adding to SortedList throws if both settings give the same column number, so that
+            // stops the reload here.
+            if (G.U.GetI("LIJSTEN_TOKENCOL", false) == G.U.GetI("LIJSTEN_EMAILCOL", false))
+            {
+                G.U.ShowAlert("Token kolom en Email kolom hebben hetzelfde nummer");
+                return;
+            }
             A1.Add(G.U.GetI("LIJSTEN_TOKENCOL", false), "TOKEN");
             A1.Add(G.U.GetI("LIJSTEN_EMAILCOL", false), "EMAIL");
             S1 = G.E.GetIKDICfromsheet(A1);
@@ -136,14 +142,14 @@ namespace CUTSK
             A = G.AES.DECODEB64(A);
             Q = Q.Replace("PW", A);
             String RESP = G.JSON.SEND_COMMAND(Q);
-            if (RESP.Contains("Invalid user name or password"))
+            if (RESP.Contains("Invalid user name or password") || RESP.StartsWith("ERROR"))
             {
                 G.U.ShowAlert(RESP);
                 return false;
             }
             JSONobj JSON = FENVONEX.G.JSON.Parse(RESP);
             // Throws if the reply has no "result" entry, for example on an error shape other than
-            // the invalid-password text.
+            // the invalid-password text or the client's own ERROR texts (server not reachable).
             JSONobj J = JSON.DIC["result"];
             String sessionid = J.S;
             String ERROR = "";

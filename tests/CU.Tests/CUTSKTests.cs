@@ -152,6 +152,25 @@ namespace CU.Tests
         }
 
         [Fact]
+        public void ReLoad_StopsOnEqualExcelColumnsOrAnUnreachableServer_AndPopsTheProject()
+        {
+            string FN = Path.Combine(EXCELTests.ROOT(), "lijst.xlsx");
+            EXCELTests.MakeWorkbook(FN, new[] { "TOKEN", "EMAIL" });
+            foreach (string[] KV in new[] { new[] { "LIJSTEN_EXCELFILE", FN }, new[] { "LIJSTEN_SHEET", "1" }, new[] { "LIJSTEN_TOKENCOL", "1" }, new[] { "LIJSTEN_EMAILCOL", "1" } })
+                G.U.SetT(KV[0], KV[1]);
+            using (DIALOGS D = new DIALOGS())
+            {
+                FAST_RELOAD.F.ReLoad("EXCEL");
+                NEWROOT("###MERGE_T");
+                SURVEY("VOOR", "123456", "http://127.0.0.1:1/", "V", "");
+                G.U.SetT("CURRENTENQDIR", "###MERGE_T");
+                Assert.False(FAST_RELOAD.F.ReLoad("VOOR"));
+                Assert.Equal(new[] { "Token kolom en Email kolom hebben hetzelfde nummer", "ERROR SERVER NIET BEREIKBAAR" }, D.TEXTS);
+            }
+            Assert.Equal("###MERGE_T", G.U.GetT("CURRENTENQDIR"));
+        }
+
+        [Fact]
         public void MergeRELOAD_StopsWithoutKeyOrLabel()
         {
             string DIR = NEWROOT("###MERGE_T");
