@@ -32,7 +32,7 @@ Public Class DEVELOPERClass
 
         ' Callers pass IMIN = -1 to get -1 about 1/(IMAX+1) of the time; for IMAX = 4, X < 0 has a
         ' 1 in 5 chance.
-        If X < 0 Then
+        If X < 0 And IMIN = -1 Then
             GetR = -1
         Else
             GetR = CInt(X)
@@ -344,10 +344,10 @@ Public Class DEVELOPERClass
         ' vernietig alle velden
         A = S.Split(";")
         For Each S In A
-            SPSSVELDEN(S) = 0
+            SPSSVELDEN(S) = -1
         Next
         ' The access code is always compared and is also the key used to align rows.
-        SPSSVELDEN("Toegangscode") = 0
+        SPSSVELDEN("Toegangscode") = -1
 
         A = T(0).Split(ControlChars.Tab)
         ' Iterates over a copy of the keys, because assigning into SPSSVELDEN while enumerating
@@ -364,7 +364,7 @@ Public Class DEVELOPERClass
 
                 End If
             Next
-            If SPSSVELDEN(ESPS) = 0 Then
+            If SPSSVELDEN(ESPS) = -1 Then
                 SW.Close()
                 MsgBox(ESPS & " niet gevonden")
                 Exit Sub

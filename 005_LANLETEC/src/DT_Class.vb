@@ -846,6 +846,7 @@ Public Class DT_Class
                 Calculate()
 
         End Select
+        F.Dispose()
 
     End Sub
 
@@ -1039,6 +1040,7 @@ Public Class DT_Class
         ' The chart is drawn into a 1000 x 700 rectangle at 10,10, in the page's units.
         Dim rec As New Rectangle(10, 10, 1000, 700)
         G.MAIN.CHART_GRAPH.Printing.PrintPaint(ev.Graphics, rec)
+        prfont.Dispose()
 
     End Sub
     Private Sub ReloadControl(ByVal vol As Boolean)
@@ -1165,6 +1167,7 @@ Public Class DT_Class
                 MINROW = -1
                 SELECTIE = ""
                 SELCELLS = G.MAIN.DT_WORK.SelectedCells
+                If SELCELLS.Count = 0 Then Exit Sub
                 MINROW = SELCELLS(0).RowIndex
                 MAXROW = MINROW
                 MINCOL = SELCELLS(0).ColumnIndex
@@ -1190,7 +1193,7 @@ Public Class DT_Class
                 Next
                 MsgBox(SELECTIE)
                 Clipboard.Clear()
-                Clipboard.SetText(SELECTIE)
+                If SELECTIE <> "" Then Clipboard.SetText(SELECTIE)
             End If
 
             If SELECTIE.Contains("volledige") Then
@@ -1198,10 +1201,9 @@ Public Class DT_Class
                 Dim MAXCOL As Integer
                 MAXROW = -1
                 SELECTIE = ""
-                ' Only rows and columns currently shown on screen are copied, not those scrolled
-                ' out of view.
-                MAXCOL = G.MAIN.DT_WORK.DisplayedColumnCount(False)
-                MAXROW = G.MAIN.DT_WORK.DisplayedRowCount(False)
+                ' All rows and columns are copied, also those scrolled out of view.
+                MAXCOL = G.MAIN.DT_WORK.ColumnCount
+                MAXROW = G.MAIN.DT_WORK.RowCount
                 For ROWACT = 0 To MAXROW - 1
                     If ROWACT > MINROW Then SELECTIE += vbCrLf
                     For COLACT = 0 To MAXCOL - 1
@@ -1214,7 +1216,7 @@ Public Class DT_Class
                 Next
                 MsgBox(SELECTIE)
                 Clipboard.Clear()
-                Clipboard.SetText(SELECTIE)
+                If SELECTIE <> "" Then Clipboard.SetText(SELECTIE)
 
             End If
         End If

@@ -570,6 +570,7 @@ Public Class TASK_RAPPORT_Class
         Dim i As Image = Image.FromFile(G.MYROOTMAP + "/temp/t.png")
         Clipboard.SetImage(i)
         G.MAIN.RTF_RAPPORT.Paste()
+        i.Dispose()
 
 
     End Sub

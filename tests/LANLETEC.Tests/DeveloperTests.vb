@@ -135,6 +135,10 @@ Public Class DeveloperTests
             File.WriteAllText(DAT, File.ReadAllText(DAT).Replace("BBX", "BBB").Replace("4.3", "4.25"))
             CLICK(F, "butSPSSVERGELIJK")
             Assert.StartsWith("ok: 9", D.TEXTS.Last())
+            ' The access code as the first column of the export.
+            File.WriteAllText(DAT, "Toegangscode	Q1	SCORE" & vbCrLf & "AAA	1	2.5" & vbCrLf & "BBB	2	3" & vbCrLf & "CCC	3	4.25" & vbCrLf)
+            CLICK(F, "butSPSSVERGELIJK")
+            Assert.StartsWith("ok: 9", D.TEXTS.Last())
         End Using
     End Sub
 

@@ -188,9 +188,19 @@ Public Class SelectieTests
     <Fact>
     Public Sub RightClick_CopiesSelectedCellsOrTheTableAsTabSeparatedText()
         START()
+        Dim W = C(Of DataGridView)("DT_WORK")
+        ' The empty table of a new slot copies nothing.
+        Using D As New DIALOGS("copy volledige tabel")
+            LANLETEC.G.DT.DT_WORK_MouseDown(W, New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
+            Assert.Equal({"kies", ""}, D.TEXTS)
+        End Using
         TABLE("GESLACHT", "Q1", "Q2")
         HEADER(0, "Categorie / data", "Selecteer categorieen")
-        Dim W = C(Of DataGridView)("DT_WORK")
+        ' The rebuilt table has no cell selected: nothing to copy.
+        Using D As New DIALOGS("copy cellen")
+            LANLETEC.G.DT.DT_WORK_MouseDown(W, New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
+            Assert.Equal({"kies"}, D.TEXTS)
+        End Using
         W.ClearSelection()
         W(1, 0).Selected = True : W(2, 1).Selected = True
         Using D As New DIALOGS("copy cellen")
@@ -198,6 +208,8 @@ Public Class SelectieTests
             Assert.Equal("3" & vbTab & "3" & vbCrLf & "3" & vbTab & "3", D.TEXTS(1))
         End Using
         Assert.Equal("3" & vbTab & "3" & vbCrLf & "3" & vbTab & "3", Clipboard.GetText())
+        ' Rows scrolled out of view are copied too.
+        W.Height = W.ColumnHeadersHeight + W.RowTemplate.Height + 4
         Using D As New DIALOGS("copy volledige tabel")
             LANLETEC.G.DT.DT_WORK_MouseDown(W, New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
             Assert.StartsWith("M" & vbTab & "3" & vbTab & "3" & vbCrLf & "V" & vbTab & "3" & vbTab & "3", D.TEXTS(1))
@@ -269,7 +281,10 @@ Public Class SelectieTests
         START()
         MENU("HELP_SELECTIE").PerformClick()
         Dim H = Application.OpenForms.OfType(Of LANLETEC.RTF_Class).Single()
-        Assert.Contains("Draaitabellen", H.Controls.Find("MYRTF", True)(0).Text)
+        Dim R = H.Controls.Find("MYRTF", True)(0)
+        Assert.Contains("Draaitabellen", R.Text)
+        ' The text box ends 10 pixels inside the client area, so its edge and scrollbar show.
+        Assert.Equal({H.ClientSize.Width - 10, H.ClientSize.Height - 10}, {R.Right, R.Bottom})
         H.Hide()
         Using D As New DIALOGS()
             MENU("HELP_SELECTIE_GRAFIEKEN").PerformClick()
