@@ -7,7 +7,7 @@ Public Class BACKUPClass
     Dim CURRENTBACKUPMAP As String
     Dim CURRENTBACKUPENQMAP As String
 
-    Private Shared Function JSONESCAPE(ByVal S As String) As String
+    Friend Shared Function JSONESCAPE(ByVal S As String) As String
         If S Is Nothing Then Return S
         ' Backslashes must be doubled before quotes are escaped; in the other order the backslash
         ' added for a quote would be doubled too. Example: a"b becomes a\"b, not a\\"b.
@@ -130,11 +130,12 @@ Public Class BACKUPClass
         JSON.LS_BASEURL = P.SERVERLINK
         CMD = "{""method"":""get_session_key"",""params"":[""USER"",""PW""],""id"":1}"
         ' User name and password land inside JSON string literals, so quotes and backslashes in
-        ' them must be escaped.
+        ' them must be escaped. The password fills only the ,"PW" slot, so a user name holding PW
+        ' stays whole.
         CMD = CMD.Replace("USER", JSONESCAPE(P.USER))
         Dim PASS As String = P.PASSWORD
         PASS = CU.G.AES.DECODEB64(PASS)
-        CMD = CMD.Replace("PW", JSONESCAPE(PASS))
+        CMD = CMD.Replace(",""PW""", ",""" & JSONESCAPE(PASS) & """")
         CR = JSON.SEND_COMMAND(CMD)
 
         If CR.Contains("Invalid user name or password") Then
@@ -144,16 +145,15 @@ Public Class BACKUPClass
         Dim JP As CU.JSONobj = FENVONEX.G.JSON.Parse(CR)
         Dim sessionid As String
         sessionid = JP.DIC("result").S
-        ' The long export is only requested after the short one succeeds.
+        ' The long export is only requested after the short one succeeds. The session is released
+        ' either way, and only D1 "responses loaded" gives True.
         If GETRESPONSES_JSON1(sessionid, "short") Then
             D1 = "responses loaded"
             If Not GETRESPONSES_JSON1(sessionid, "long") Then
                 D1 = "long data not loaded"
-                Return False
             End If
         Else
             D1 = "short data not loaded"
-            Return False
         End If
 
 
@@ -161,7 +161,7 @@ Public Class BACKUPClass
         CMD = CMD.Replace("sessionid", sessionid)
         CR = JSON.SEND_COMMAND(CMD)
 
-        Return True
+        Return D1 = "responses loaded"
 
     End Function
 
@@ -210,7 +210,7 @@ Public Class BACKUPClass
         CMD = CMD.Replace("USER", JSONESCAPE(P.USER))
         Dim PASS As String = P.PASSWORD
         PASS = CU.G.AES.DECODEB64(PASS)
-        CMD = CMD.Replace("PW", JSONESCAPE(PASS))
+        CMD = CMD.Replace(",""PW""", ",""" & JSONESCAPE(PASS) & """")
         CR = JSON.SEND_COMMAND(CMD)
 
         If CR.Contains("Invalid user name or password") Then
@@ -241,7 +241,7 @@ Public Class BACKUPClass
         ' A list is required under "result"; any other shape means the server sent an error text
         ' instead of groups.
         If Not JP.DIC("result").IKBEN = CU.JSONobj.IKBENE.LA Then
-            U.ShowAlert("error: " & CR)
+            U.ShowAlert("error: " & JSON_GROUPS)
             U.LOG_Do("D1 type not AR", True)
             Return False
         End If
@@ -285,7 +285,7 @@ Public Class BACKUPClass
         CMD = CMD.Replace("USER", JSONESCAPE(P.USER))
         Dim PASS As String = P.PASSWORD
         PASS = CU.G.AES.DECODEB64(PASS)
-        CMD = CMD.Replace("PW", JSONESCAPE(PASS))
+        CMD = CMD.Replace(",""PW""", ",""" & JSONESCAPE(PASS) & """")
 
         CR = JSON.SEND_COMMAND(CMD)
         If CR.Contains("Invalid user name or password") Then
@@ -386,7 +386,7 @@ Public Class BACKUPClass
         GROEP = D1
         GROEPDIR = ""
         For Each DIR As String In AR
-            If DIR.Contains(D1) Then
+            If DIR.Split("\"c, "/"c).Last() = D1 Then
                 GROEPDIR = DIR
             End If
         Next

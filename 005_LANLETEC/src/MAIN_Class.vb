@@ -332,16 +332,19 @@ Public Class MAIN_Class
                 If Not G.MAIN_PROJECT.CheckUser Then
                     HideMenu(False)
                     CU.CC.C.POPZANDLOPER(False)
+                    UpdateTitel()
                     Exit Sub
                 End If
                 If Not G.MAIN_PROJECT.LOADGROEPENifNotLoaded Then
                     HideMenu(False)
                     CU.CC.C.POPZANDLOPER(False)
+                    UpdateTitel()
                     Exit Sub
                 End If
                 If Not G.MAIN_PROJECT.MENU_LOADresponses Then
                     HideMenu(False)
                     CU.CC.C.POPZANDLOPER(False)
+                    UpdateTitel()
                     Exit Sub
                 End If
                 ' thereafter : proces responses
@@ -462,6 +465,7 @@ Public Class MAIN_Class
         T = My.Application.Info.DirectoryPath & "\QUICKHELP.txt"
         sr = My.Computer.FileSystem.OpenTextFileReader(T)
         T = sr.ReadToEnd()
+        sr.Close()
         ' VERSION is shown above the quick help text.
         MsgBox(VERSION & vbCrLf & T)
     End Sub

@@ -158,6 +158,7 @@ Public Class MAIN_PROJECT_Class
     Cls.C.POPZANDLOPER(True)
     If Not G.JSON.Contact() Then
       Cls.C.POPZANDLOPER(False)
+      G.P.USERISOK = False
       Exit Sub
     End If
     Cls.C.POPZANDLOPER(False)
@@ -250,15 +251,16 @@ Public Class MAIN_PROJECT_Class
     G.JSON.LS_BASEURL = G.P.SERVERLINK
 
     ' Every server call uses the same sequence: get_session_key with the decoded password, the
-    ' call itself, then release_session_key.
+    ' call itself, then release_session_key. User name and password are JSON-escaped, and the
+    ' password fills only the ,"PW" slot, so a user name holding PW stays whole.
     comm = "{""method"":""get_session_key"",""params"":[""USER"",""PW""],""id"":1}"
-    comm = comm.Replace("USER", G.P.USER)
+    comm = comm.Replace("USER", BACKUPClass.JSONESCAPE(G.P.USER))
     sessionkey = G.P.PASSWORD
     ' The password is kept only in the form returned by ENCODEB64 and decoded just before building
     ' the login call.
     sessionkey = G.AES.DECODEB64(sessionkey)
 
-    comm = comm.Replace("PW", sessionkey)
+    comm = comm.Replace(",""PW""", ",""" & BACKUPClass.JSONESCAPE(sessionkey) & """")
     RES = G.JSON.SEND_COMMAND(comm)
     If RES.Contains("Invalid user name or password") Then
       MsgBox(RES)
@@ -282,11 +284,9 @@ Public Class MAIN_PROJECT_Class
       X = GETRESPONSES_JSON1(sessionkey, "long")
       If Not X Then
         BOODSCHAP = "long data not loaded"
-        Return False
       End If
     Else
       BOODSCHAP = "short data not loaded"
-      Return False
     End If
 
     comm = "{""method"":""release_session_key"",""params"":[""sessionid""],""id"":1}"
@@ -294,7 +294,7 @@ Public Class MAIN_PROJECT_Class
     RES = G.JSON.SEND_COMMAND(comm)
 
 
-    Return True
+    Return X
   End Function
 
   Public Function MENU_LOADresponses() As Boolean
@@ -392,11 +392,11 @@ Public Class MAIN_PROJECT_Class
     G.JSON.LS_BASEURL = G.P.SERVERLINK
 
     comm = "{""method"":""get_session_key"",""params"":[""USER"",""PW""],""id"":1}"
-    comm = comm.Replace("USER", G.P.USER)
+    comm = comm.Replace("USER", BACKUPClass.JSONESCAPE(G.P.USER))
     sessionkey = G.P.PASSWORD
     sessionkey = G.AES.DECODEB64(sessionkey)
 
-    comm = comm.Replace("PW", sessionkey)
+    comm = comm.Replace(",""PW""", ",""" & BACKUPClass.JSONESCAPE(sessionkey) & """")
     RES = G.JSON.SEND_COMMAND(comm)
     If RES.Contains("Invalid user name or password") Then
       MsgBox(RES)
@@ -480,11 +480,11 @@ Public Class MAIN_PROJECT_Class
     Dim sessionkey As String
 
     comm = "{""method"":""get_session_key"",""params"":[""USER"",""PW""],""id"":1}"
-    comm = comm.Replace("USER", G.P.USER)
+    comm = comm.Replace("USER", BACKUPClass.JSONESCAPE(G.P.USER))
     sessionkey = G.P.PASSWORD
     sessionkey = G.AES.DECODEB64(sessionkey)
 
-    comm = comm.Replace("PW", sessionkey)
+    comm = comm.Replace(",""PW""", ",""" & BACKUPClass.JSONESCAPE(sessionkey) & """")
     RES = G.JSON.SEND_COMMAND(comm)
     If RES.Contains("Invalid user name or password") Then
       MsgBox(RES)
@@ -893,6 +893,7 @@ Public Class MAIN_PROJECT_Class
       FULL = My.Application.Info.DirectoryPath & "\TESTS\" & TESTNAME & ".txt"
       DATAFILE = My.Computer.FileSystem.OpenTextFileReader(FULL)
       INSTR = DATAFILE.ReadToEnd()
+      DATAFILE.Close()
       ' SCRIPT holds the working text that the chosen norms later replace. SCRIPTORIG keeps the
       ' test file as read so norm selection can restart from it.
       XNODE.SetAttribute("SCRIPT", INSTR)            ' temporary test
@@ -983,6 +984,7 @@ Public Class MAIN_PROJECT_Class
       End If
 
       INSTR = SelectNorm(TESTNAME)
+      If INSTR = "" Then Exit Sub
       XNODE.SetAttribute("SCRIPT", INSTR)
       G.MAIN.DG_PROJECT.Item(2, ROW).Value = SelectNorm_PAR
       XNODE.SetAttribute("DECIELEN", SelectNorm_PAR)
@@ -1092,11 +1094,11 @@ Public Class MAIN_PROJECT_Class
     G.JSON.LS_BASEURL = G.P.SERVERLINK
 
     comm = "{""method"":""get_session_key"",""params"":[""USER"",""PW""],""id"":1}"
-    comm = comm.Replace("USER", G.P.USER)
+    comm = comm.Replace("USER", BACKUPClass.JSONESCAPE(G.P.USER))
     sessionkey = G.P.PASSWORD
     sessionkey = G.AES.DECODEB64(sessionkey)
 
-    comm = comm.Replace("PW", sessionkey)
+    comm = comm.Replace(",""PW""", ",""" & BACKUPClass.JSONESCAPE(sessionkey) & """")
     RES = G.JSON.SEND_COMMAND(comm)
     If RES.Contains("Invalid user name or password") Then
       MsgBox(RES)
@@ -1168,6 +1170,7 @@ Public Class MAIN_PROJECT_Class
       QQ = PP.DIC("participant_info")
       If QQ.IKBEN <> JSONobj.IKBENE.DIC Then
         MsgBox("verkeerd")
+        writer.Close()
         Exit Sub
       End If
 
@@ -1206,11 +1209,11 @@ Public Class MAIN_PROJECT_Class
     Dim X1, X2 As String
 
     comm = "{""method"":""get_session_key"",""params"":[""USER"",""PW""],""id"":1}"
-    comm = comm.Replace("USER", G.P.USER)
+    comm = comm.Replace("USER", BACKUPClass.JSONESCAPE(G.P.USER))
     sessionkey = G.P.PASSWORD
     sessionkey = G.AES.DECODEB64(sessionkey)
 
-    comm = comm.Replace("PW", sessionkey)
+    comm = comm.Replace(",""PW""", ",""" & BACKUPClass.JSONESCAPE(sessionkey) & """")
     RES = G.JSON.SEND_COMMAND(comm)
     If RES.Contains("Invalid user name or password") Then
       MsgBox(RES)
@@ -1320,11 +1323,11 @@ Public Class MAIN_PROJECT_Class
     G.JSON.LS_BASEURL = G.P.SERVERLINK
 
     comm = "{""method"":""get_session_key"",""params"":[""USER"",""PW""],""id"":1}"
-    comm = comm.Replace("USER", G.P.USER)
+    comm = comm.Replace("USER", BACKUPClass.JSONESCAPE(G.P.USER))
     sessionkey = G.P.PASSWORD
     sessionkey = G.AES.DECODEB64(sessionkey)
 
-    comm = comm.Replace("PW", sessionkey)
+    comm = comm.Replace(",""PW""", ",""" & BACKUPClass.JSONESCAPE(sessionkey) & """")
     RES = G.JSON.SEND_COMMAND(comm)
     If RES.Contains("Invalid user name or password") Then
       MsgBox(RES)
@@ -1351,7 +1354,7 @@ Public Class MAIN_PROJECT_Class
 
 
     comm = "{""method"":""list_surveys"",""params"":[""sessionid"",""USER""],""id"":1}"
-    comm = comm.Replace("USER", G.P.USER)
+    comm = comm.Replace("USER", BACKUPClass.JSONESCAPE(G.P.USER))
     comm = comm.Replace("sessionid", sessionkey)
 
     RES = G.JSON.SEND_COMMAND(comm)
@@ -1409,10 +1412,10 @@ Public Class MAIN_PROJECT_Class
     ReloadProjecten()
     Dim SL As SortedList = G.XMLPLUS.S2SortedList(G.P.ENQUETELISTRAW)
 
-    ' End terminates the whole application.
-    If SL.Count = 0 Then
+    ' No list (the server could not be reached) or no chosen survey keeps the open project.
+    If SL Is Nothing OrElse SL.Count = 0 Then
       MsgBox("er is een fout opgetreden : mail beheer@survey.example")
-      End
+      Exit Sub
     End If
     Dim N As Integer = SL.Count - 1
 

@@ -59,7 +59,6 @@ Public Class SERVERJOBSTests
     Public Sub ChangeUser_LogsInOnTheServer_AndAWrongPasswordIsRefused()
         Using S As New SURVEYSERVER()
             START(S.LINK)
-            P.USERISOK = False
             Using D As New DIALOGS(CObj({"tester", "fout"}))
                 LANLETEC.G.MAIN_PROJECT.ChangeUser()
                 Assert.StartsWith("gebruikersnaam of paswoord zijn niet correct", D.TEXTS(1))
@@ -165,6 +164,25 @@ Public Class SERVERJOBSTests
     End Sub
 
     <Fact>
+    Public Sub LoadResponses_UserNameWithPW_AndPasswordWithQuoteAndBackslash_LogIn()
+        Dim DATA = Path.Combine(Path.GetTempPath(), "SERVERDATA_" & Path.GetRandomFileName())
+        My.Computer.FileSystem.CopyDirectory(SURVEYSERVER.DATA, DATA)
+        File.WriteAllText(Path.Combine(DATA, "users.json"), "{""users"": {""JPWouters"": ""ge\""he\\im""}}")
+        Dim F = Path.Combine(DATA, "surveys", "123456.json")
+        File.WriteAllText(F, File.ReadAllText(F).Replace("""owners"": [""tester""", """owners"": [""JPWouters"""))
+        Using S As New SURVEYSERVER(3, DATA)
+            START(S.LINK, "JPWouters", "ge""he\im")
+            PROJECT("123456", "Welzijn voormeting")
+            Using D As New DIALOGS()
+                ' The step itself: the contact check that MENU_LOADresponses makes first is FENVONEX's.
+                Assert.True(LANLETEC.G.MAIN_PROJECT.GetType().GetMethod("GETRESPONSES_JSON", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(LANLETEC.G.MAIN_PROJECT, Nothing))
+                Assert.Empty(D.TEXTS)
+            End Using
+            Assert.True(File.Exists(P.GetFULLNAMEinENQ("RESPONSDATA_long.TXT")))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub LoadGroups_UnknownSurvey_SaysNoData()
         Using S As New SURVEYSERVER()
             START(S.LINK)
@@ -213,6 +231,7 @@ Public Class SERVERJOBSTests
             Assert.StartsWith("Welzijn nameting(654321)", LANLETEC.G.MAIN.Text)
             Dim USERDIR = Directory.GetDirectories(Path.Combine(ROOT, "BACKUPS", DATUM)).Single()
             Dim ENQDIR = Directory.GetDirectories(USERDIR).Single()
+            Directory.CreateDirectory(Path.Combine(USERDIR & "2", "ANDERE"))   ' another user's backup folder, USERDIR's name in front
             Assert.EndsWith("_tester_123456_Welzijn_voormeting", ENQDIR)
             Assert.Equal({"GROUPS.XML", "GROUPS_EXTENDED.XML", "RESPONSDATA_long.TXT", "RESPONSDATA_long.csv", "RESPONSDATA_short.TXT", "RESPONSDATA_short.csv"},
                          Directory.GetFiles(ENQDIR).Select(Function(F) Path.GetFileName(F)).OrderBy(Function(F) F, StringComparer.Ordinal))
