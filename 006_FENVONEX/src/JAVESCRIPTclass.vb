@@ -383,8 +383,8 @@ Public Class JAVESCRIPTclass 'JAVESC jvs javesc
         Dim SWITCHED As Boolean
         Dim COL1 As Collection
         Dim COL2 As Collection
-        Dim V1 As Integer
-        Dim V2 As Integer
+        Dim V1 As Double
+        Dim V2 As Double
         Dim INDEX1 As Integer
         Dim INDEX2 As Integer
         INDEX1 = 0 : INDEX2 = 0
@@ -441,10 +441,10 @@ Public Class JAVESCRIPTclass 'JAVESC jvs javesc
                 COL1 = COLOUT(COLOUTSORT(X))
                 COL2 = COLOUT(COLOUTSORT(X + 1))
                 SORTVELD = COL1(INDEX1)
-                ' Val reads leading digits, so non-numeric text counts as 0. Assigning to Integer
-                ' rounds, so "2.4" and "2.0" compare as equal.
-                V1 = Val(COL1(INDEX1))
-                V2 = Val(COL2(INDEX1))
+                ' Val reads leading digits, so non-numeric text counts as 0. A decimal comma, as
+                ' Format writes the scores in a Dutch culture, is read as a point.
+                V1 = Val(Replace(COL1(INDEX1), ",", "."))
+                V2 = Val(Replace(COL2(INDEX1), ",", "."))
                 If ((V2 < V1) And NH) Or ((V2 > V1) And Not NH) Then
                     V1 = COLOUTSORT(X)
                     COLOUTSORT(X) = COLOUTSORT(X + 1)
@@ -483,13 +483,13 @@ Public Class JAVESCRIPTclass 'JAVESC jvs javesc
                 For X = 2 To AANT - 1
                     COL1 = COLOUT(COLOUTSORT(X))
                     COL2 = COLOUT(COLOUTSORT(X + 1))
-                    V1 = Val(COL1(INDEX1))
-                    V2 = Val(COL2(INDEX1))
+                    V1 = Val(Replace(COL1(INDEX1), ",", "."))
+                    V2 = Val(Replace(COL2(INDEX1), ",", "."))
                     ' In the second pass, only neighbours with an equal first key are swapped, so
                     ' the first-level order is kept.
                     If V1 = V2 Then    'skip
-                        V1 = Val(COL1(INDEX2))
-                        V2 = Val(COL2(INDEX2))
+                        V1 = Val(Replace(COL1(INDEX2), ",", "."))
+                        V2 = Val(Replace(COL2(INDEX2), ",", "."))
                         If ((V2 < V1) And NH) Or ((V2 > V1) And Not NH) Then
                             V1 = COLOUTSORT(X)
                             COLOUTSORT(X) = COLOUTSORT(X + 1)
@@ -623,7 +623,7 @@ Public Class JAVESCRIPTclass 'JAVESC jvs javesc
         Dim TOT As Integer = 0
         Dim COUNT As Integer = 0
         Dim RES As Integer = 0
-        Dim NUMBER1 As Integer = Val(FACTOR)
+        Dim NUMBER1 As Double = Val(FACTOR)
         For Each VELD In NAMEN
             WAARDE = T(VELD)
             If IsNumeric(WAARDE) Then

@@ -55,8 +55,8 @@ Public Class JSONClass
                     INDEX += 1
                     TELL += 1
                     HASESC = True
-                    ' A backslash as the last character returns "", not "?", so callers store it
-                    ' as an empty string value.
+                    ' A backslash as the last character returns "", not Nothing, so callers store
+                    ' it as an empty string value.
                     If INDEX = MAX Then
                         MsgBox("parse error in ParseGetS")
                         Return ""
@@ -87,10 +87,10 @@ Public Class JSONClass
             ElseIf C = " " Or C = vbLf Or C = vbCr Then
                 INDEX += 1
             Else
-                Return "?"
+                Return Nothing
             End If
         End While
-        Return "?"
+        Return Nothing
     End Function
     Private Function ParseGetChar(ByVal C As String) As Boolean
         Dim INDEXBACK As Integer
@@ -124,9 +124,9 @@ Public Class JSONClass
                 INDEX += 1
             Else
                 Try
-                    ' CInt of one character passes only for a digit, so negative numbers, true and
-                    ' false are not values here.
-                    I = CInt(X)
+                    ' CInt of one character passes only for a digit; a minus sign starts a negative
+                    ' number, and t and f start true and false.
+                    If Not "-tf".Contains(X) Then I = CInt(X)
                 Catch ex As Exception
                     Return False
                 End Try
@@ -135,7 +135,7 @@ Public Class JSONClass
         End While
         Return False
     End Function
-    Private Function ParseGetInt() As Integer
+    Private Function ParseGetInt() As String
         Dim C As String
         Dim I As Integer
         Dim IC As Boolean
@@ -148,10 +148,9 @@ Public Class JSONClass
                 INDEX += 1
             Else
                 Try
-                    ' Example: "123," gives 123 and leaves INDEX on the comma. A decimal such as
-                    ' 1.5 stops at the point and then fails the separator check. Digits beyond the
-                    ' Integer range make CInt throw, giving -1.
-                    I = CInt(C)
+                    ' Example: "123," gives "123" and leaves INDEX on the comma. Sign, point and
+                    ' exponent are read with the digits, and so are the letters of true and false.
+                    If Not "-+.eEtrufals".Contains(C) Then I = CInt(C)
                     IC = True
                     INT += C
                     INDEX += 1
@@ -159,21 +158,23 @@ Public Class JSONClass
 
                     If IC = False Then
                         MsgBox("no number " & G.P.ENQNAME)
-                        Return -1
+                        Return Nothing
                     End If
                     Try
-                        I = CInt(INT)
-                        Return I
+                        ' The text comes back whole, so a number beyond the Integer range or with a
+                        ' point keeps its value; anything but a number, true or false fails.
+                        If INT <> "true" And INT <> "false" Then Double.Parse(INT, Globalization.CultureInfo.InvariantCulture)
+                        Return INT
                     Catch ex2 As Exception
                         MsgBox("int error ??? " & G.P.ENQNAME)
-                        Return -1
+                        Return Nothing
                     End Try
                 End Try
 
             End If
         End While
-        ' Input that ends straight after the digits returns -1, not the number.
-        Return -1
+        ' Input that ends straight after the digits returns Nothing, not the number.
+        Return Nothing
     End Function
     Private Function ParseGetnull() As Boolean
         Dim INDEXBACK As Integer
@@ -234,9 +235,10 @@ Public Class JSONClass
             C = JS.Substring(INDEX, 1)
             Select Case MODE
                 Case PSTATE.START_DIC_VAL
+                    ' An empty list "[]" ends at once.
+                    If AR.AR.Count = 0 AndAlso ParseGetChar("]") Then Return True
                     NS = ParseGetS()
-                    ' An empty list "[]" ends with "VAL error", since "]" is not a value.
-                    If NS <> "?" Then
+                    If NS IsNot Nothing Then
                         ParseAndAddString(AR, NS)
                     ElseIf ParseGetChar("[") Then
                         MsgBox("[ in [ kan dit??? " & G.P.ENQNAME)
@@ -246,8 +248,9 @@ Public Class JSONClass
                         If Not ParseAndAddJSON(AR) Then Return False
 
                     ElseIf ParseIsInt() Then
-                        ARINT = ParseGetInt()
-                        ParseAndAddInt(AR, ARINT)
+                        NS = ParseGetInt()
+                        If NS Is Nothing Then Return False
+                        If Integer.TryParse(NS, ARINT) Then ParseAndAddInt(AR, ARINT) Else ParseAndAddString(AR, NS)
 
                     ElseIf ParseGetnull() Then
                         ParseAndAddnull(AR, ARINT)
@@ -369,9 +372,10 @@ Public Class JSONClass
             S = JS.Substring(INDEX, 1)
             Select Case MODE
                 Case PSTATE.START_FIRST_DIC_KEY, PSTATE.START_DIC_KEY
+                    ' An empty object "{}" ends at once.
+                    If MODE = PSTATE.START_FIRST_DIC_KEY AndAlso ParseGetChar("}") Then Return True
                     KEY = ParseGetS()
-                    ' "{}" fails here, since "}" is not a key string.
-                    If KEY = "?" Then
+                    If KEY Is Nothing Then
                         MsgBox("no key " & G.P.ENQNAME)
                         Return False
                     End If
@@ -382,9 +386,7 @@ Public Class JSONClass
                     MODE = PSTATE.START_DIC_VAL
                 Case PSTATE.START_DIC_VAL
                     VAL = ParseGetS()
-                    ' "?" is the no-string signal, so a string whose text is exactly ? has already
-                    ' been consumed and the parse ends with "VAL error".
-                    If VAL <> "?" Then
+                    If VAL IsNot Nothing Then
                         ParseAndAddString(AR, VAL, KEY)
                     ElseIf ParseGetChar("[") Then
                         If Not ParseArray(AR, KEY) Then
@@ -394,9 +396,11 @@ Public Class JSONClass
                     ElseIf ParseGetChar("{") Then
                         If Not ParseAndAddJSON(AR, KEY) Then Return False
                     ElseIf ParseIsInt() Then
-                        ARINT = ParseGetInt()
-                        ' A failed read still stores -1 under the key.
-                        ParseAndAddInt(AR, ARINT, KEY)
+                        VAL = ParseGetInt()
+                        If VAL Is Nothing Then Return False
+                        ' A whole number in the Integer range is stored as INT; any other number, true
+                        ' and false are stored as their text.
+                        If Integer.TryParse(VAL, ARINT) Then ParseAndAddInt(AR, ARINT, KEY) Else ParseAndAddString(AR, VAL, KEY)
                     ElseIf ParseGetnull() Then
                         ParseAndAddnull(AR, KEY)
                     Else
@@ -450,10 +454,10 @@ Public Class JSONClass
             Return AR
         End If
         If Not ParseAndAddJSON(AR) Then
-            AR.IKBEN = CU.JSONobj.IKBENE.FOUTJSON
+            AR.AR(0).IKBEN = CU.JSONobj.IKBENE.FOUTJSON
         End If
         ' ParseAndAddJSON adds the root object to the wrapper list before filling it, so element 0
-        ' is returned even when parsing stopped partway.
+        ' is returned even when parsing stopped partway, then marked FOUTJSON.
         ANS = AR.AR(0)
         Return ANS
     End Function
@@ -461,8 +465,8 @@ Public Class JSONClass
     Public Function Contact() As Boolean
         Dim T As Integer
         RETURNSTATUS = -1
-        ' Only status 0 ("ERROR" in the reply) leads to another try. Bad credentials and an empty
-        ' reply stop at once.
+        ' Only status 0 ("ERROR" in the reply, or no session key in it) leads to another try. Bad
+        ' credentials and an empty reply stop at once.
         For T = 1 To 3
             Contact1()
             If RETURNSTATUS = 2 Then
@@ -487,9 +491,9 @@ Public Class JSONClass
         G.JSON.LS_BASEURL = G.P.SERVERLINK
 
         S = "{""method"":""get_session_key"",""params"":[""USER"",""PW""],""id"":1}"
-        S = S.Replace("USER", JsonEscape(G.P.USER))
         BA64 = G.AES.DECODEB64(G.P.PASSWORD)
-        S = S.Replace("PW", JsonEscape(BA64))
+        ' Both placeholders are filled in one Replace, so neither value is searched for the other.
+        S = S.Replace("[""USER"",""PW""]", "[""" & JsonEscape(G.P.USER) & """,""" & JsonEscape(BA64) & """]")
 
         HC = G.JSON.SEND_COMMAND(S)
         If HC = "" Then RETURNSTATUS = 3 : MsgBox("Het lijkt alsof JSON RPC niet aan staat") : Exit Sub
@@ -500,6 +504,9 @@ Public Class JSONClass
         If HC.Contains("ERROR") Then RETURNSTATUS = 0 : Exit Sub
         G.U.LOG_Do(HC, True)
         AR = G.JSON.Parse(HC)
+        ' A reply that did not parse, or whose result is null or a status object, holds no session
+        ' key.
+        If AR.IKBEN = CU.JSONobj.IKBENE.FOUTJSON OrElse AR.DIC("result").IKBEN <> CU.JSONobj.IKBENE.STRING Then RETURNSTATUS = 0 : Exit Sub
         ARANS = AR.DIC("result")
         T = ARANS.S
 

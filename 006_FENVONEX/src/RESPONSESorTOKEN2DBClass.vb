@@ -42,8 +42,8 @@ Public Class RESPONSESorTOKEN2DBClass
                     CHUNK = CHUNK & A
                 End If
             Else
-                ' A quote with no closing quote never reaches CHUNKS, so everything after it is
-                ' dropped from the result.
+                ' A quote with no closing quote never reaches CHUNKS; after the loop it is kept
+                ' with its text as plain text.
                 If A = """" Then
                     'start
                     CHUNK = ""
@@ -53,6 +53,7 @@ Public Class RESPONSESorTOKEN2DBClass
                 End If
             End If
         Loop
+        If INTEXT Then CLEAN = CLEAN & """" & CHUNK
         JSONSTRING = CLEAN
     End Sub
     Function GetIt(ByVal TIN As String) As Collection
@@ -70,12 +71,12 @@ Public Class RESPONSESorTOKEN2DBClass
         For Each S In SS
             CLEAN = S.Trim
             ' Any trimmed item starting with "%" is looked up in CHUNKS. Plain items are added
-            ' untrimmed.
+            ' trimmed too.
             If CLEAN.StartsWith("%") Then
                 CLEAN = CLEAN.Replace("%", "")
                 RET.Add(CHUNKS(CLEAN), Nothing, Nothing, Nothing)
             Else
-                RET.Add(S, Nothing, Nothing, Nothing)
+                RET.Add(CLEAN, Nothing, Nothing, Nothing)
 
             End If
 
@@ -150,7 +151,7 @@ Public Class RESPONSESorTOKEN2DBClass
             REGELS = RECSCSV.Split(vbLf)
             LABELSW.Close()
             For Each R In REGELS
-                If R.Trim = "" Then Continue For
+                If R.Trim = "" Or Not R.Contains("=") Then Continue For
                 INPUTREGEL = R.Split("=")
                 If INPUTREGEL(1) = "-" Then
                     LABELVALUES(INPUTREGEL(0)) = INPUTREGEL(0)
@@ -187,7 +188,7 @@ Public Class RESPONSESorTOKEN2DBClass
                 If Not SELSLIST = "" Then                                   'tegen &
                     ' Columns listed with a leading "&" in the select file take their value from
                     ' the long file instead of the short one.
-                    If SELSLIST.Contains("&" & CATlong) Then CATshortName = regel2REC2COLS
+                    If (SELSLIST & "|").Contains("|&" & CATlong & "|") Then CATshortName = regel2REC2COLS
                 End If
 
                 VE = ""

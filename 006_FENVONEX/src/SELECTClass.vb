@@ -46,6 +46,9 @@ Public Class SELECTClass
         FRM.Text = MES
 
         FRM.Height = (ANST.Count + VERT) * ROW + 40
+        For Each BUT In FRM.Controls.OfType(Of Button).ToList()
+            BUT.Dispose()
+        Next
         FRM.Controls.Clear()
 
         ' Capped at 90% of the primary screen; AutoScroll lets the remaining buttons be scrolled
@@ -143,6 +146,9 @@ Public Class SELECTClass
 
         FRM.Width = MLEN * 10
         FRM.Text = MES
+        For Each BUT In FRM.Controls.OfType(Of Button).ToList()
+            BUT.Dispose()
+        Next
         FRM.Controls.Clear()
 
 
@@ -256,7 +262,12 @@ Public Class SELECTClass
         End If
         FRM.StartPosition = FormStartPosition.CenterScreen
         FRM.ControlBox = False
+        For Each BUT As Button In FRM.Controls.OfType(Of Button).ToList()
+            BUT.Dispose()
+        Next
+        FRM.Controls.Clear()
 
+        HBOX.Text = ""
         HBOX.Height = 30
         HBOX.Width = 150
         HBOX.Top = 10
@@ -290,12 +301,12 @@ Public Class SELECTClass
     End Function
 
     Private Sub CLICKONOK(sender As Object, e As EventArgs)
-        FRM.Hide()
+        FRM.Close()
     End Sub
     Private Sub CLICKONCANCEL(sender As Object, e As EventArgs)
         ' Cancel and an empty entry both return "".
         HBOX.Text = ""
-        FRM.Hide()
+        FRM.Close()
     End Sub
 
     ''' <summary>
@@ -531,10 +542,13 @@ Public Class SELECTClass
         End If
 
         IND = 0
+        ' The right texts move, so a right entry picked before this click is no longer picked.
+        SORTSW1 = 0
         For Each ATEXT In HCOL2
             IND += 1
             BUT = SORTBUTS2(IND)
             BUT.Text = ATEXT
+            BUT.BackColor = Color.Bisque
         Next
     End Sub
 

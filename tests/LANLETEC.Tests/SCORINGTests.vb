@@ -160,12 +160,12 @@ Public Class SCORINGTests
     Public Sub EVALUATE_ACTION_SavesTheParametersOfTheScriptAndSortsItsOutput()
         ROOT()
         Dim J As New FENVONEX.JAVESCRIPTclass
-        J.RDBTOTAL = SD({"KEY", "K1", "SCORE", "3"}, {"KEY", "K2", "SCORE", "9"}, {"KEY", "K3", "SCORE", "5"})
+        J.RDBTOTAL = SD({"KEY", "K1", "SCORE", "2,25"}, {"KEY", "K2", "SCORE", "9"}, {"KEY", "K3", "SCORE", "2,5"})
         J.VELDEN = {"KEY", "SCORE"} : J.NXT_SELECT = {"ALL", "ALL"} : J.SORTSTRING = "SCORE|D"
         Assert.True(J.EVALUATE_ACTION("var N = 0; S.STRT(""RDBTOTAL""); while (S.NXT()) { N++; S.WA(); } S.SORT(); S.P(""AANTAL"", """" + N);", 7))
         Assert.Contains("KEY=""AANTAL"" DATA=""3""", File.ReadAllText(G.P.GetFULLNAMEinENQ("PAR7.XML")))
         Assert.Equal({"K2", "K3", "K1"}, {2, 3, 4}.Select(Function(I) CStr(J.COLOUT(J.COLOUTSORT(I))(1))))
-        J.NXT_SELECT = {"SCORE", "5"}
+        J.NXT_SELECT = {"SCORE", "2,5"}
         Assert.True(J.EVALUATE_ACTION("var N = ''; S.STRT(""RDBTOTAL""); while (S.NXT()) { N += S.T(""KEY""); } S.P(""GEKOZEN"", N);", 7))
         J.LoadParameters(7)
         Assert.Equal("K3", J.PAR_XML("GEKOZEN"))

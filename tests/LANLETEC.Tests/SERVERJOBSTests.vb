@@ -80,6 +80,18 @@ Public Class SERVERJOBSTests
             Assert.Equal("tester", P.USER)
             Assert.Equal("geheim", CU.G.AES.DECODEB64(P.PASSWORD))
         End Using
+        ' A server that cannot read its users answers result null: no session key, no login.
+        Dim DATA = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "NOUSERS_" & Path.GetRandomFileName())).FullName
+        File.WriteAllText(Path.Combine(DATA, "users.json"), "x")
+        Using S As New SURVEYSERVER(3, DATA)
+            P.SERVERLINK = S.LINK
+            P.USERISOK = False
+            Using D As New DIALOGS(CObj({"tester", "geheim"}))
+                LANLETEC.G.MAIN_PROJECT.ChangeUser()
+                Assert.Contains("kan geen verbinding met server maken na 3 pogingen", D.TEXTS)
+            End Using
+            Assert.False(P.USERISOK)
+        End Using
     End Sub
 
     <Fact>
@@ -137,6 +149,23 @@ Public Class SERVERJOBSTests
             Assert.True(Directory.Exists(Path.Combine(ROOT, "ENQUETES", P.CURRENTENQDIR)), P.CURRENTENQDIR)
             Assert.StartsWith("127001_", P.CURRENTENQDIR)
             Assert.EndsWith("_tester_123456_Welzijn_voormeting", P.CURRENTENQDIR)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Parse_ReadsEmptyListsAndObjectsNumbersTrueFalseAndAQuestionMark_AndMarksAReplyThatBreaksOff()
+        START("")
+        Using D As New DIALOGS()
+            Dim R = FENVONEX.G.JSON.Parse("{""id"":1,""result"":{""lijst"":[],""object"":{},""min"":-2,""getallen"":[1.5,12345678901],""ja"":true,""nee"":false,""titel"":""?""},""error"":null}").DIC("result")
+            Assert.Empty(D.TEXTS)
+            Assert.Equal(CU.JSONobj.IKBENE.ARRAYL, R.DIC("lijst").IKBEN)
+            Assert.Empty(R.DIC("lijst").AR)
+            Assert.Equal(CU.JSONobj.IKBENE.DICL, R.DIC("object").IKBEN)
+            Assert.Empty(R.DIC("object").DIC)
+            Assert.Equal(-2, R.DIC("min").I)
+            Assert.Equal({"1.5", "12345678901", "true", "false", "?"}, {R.DIC("getallen").AR(0).S, R.DIC("getallen").AR(1).S, R.DIC("ja").S, R.DIC("nee").S, R.DIC("titel").S})
+            Assert.Equal(CU.JSONobj.IKBENE.FOUTJSON, FENVONEX.G.JSON.Parse("{""id"":1,""result"":{""a"":""b"",""c"":x}}").IKBEN)
+            Assert.StartsWith("VAL error", Assert.Single(D.TEXTS))
         End Using
     End Sub
 

@@ -280,6 +280,24 @@ Public Class SelectieTests
     End Sub
 
     <Fact>
+    Public Sub SelectionDialogs_PasswordBoxStartsEmptyOnTheUsedForm_AndAPickMadeBeforeALeftRowClickIsDropped()
+        START()
+        Dim S As New FENVONEX.SELECTClass
+        Using D As New DIALOGS("B", "geheim", "CANCEL")
+            Assert.Equal("B", S.Go("|A|B", "kies"))
+            Assert.Equal("geheim", S.HInputbox("paswoord"))
+            Assert.Equal("", S.HInputbox("paswoord"))
+        End Using
+        Assert.True(LANLETEC.G.MAIN.Enabled)
+        Dim L As New Collection, R As New Collection
+        For Each T In {"A", "B", "C"} : L.Add(T) : Next
+        For Each T In {"X", "Y"} : R.Add(T) : Next
+        Using D As New DIALOGS("Y|B|X|OK")
+            Assert.Equal({Nothing, "X", "-", "Y"}, S.ReSort(L, R, "", 0))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SelectieAndProjectMenus_PreviousVersion_KeyLabel_TabulaRasa_Afsluiten()
         START()
         File.WriteAllText(Path.Combine(ENQ, "HISTORY", "240101120000_RDBTOTAL.XML"), "")
