@@ -133,14 +133,14 @@ namespace CUTSK
                 return false;
             }
             G.JSON.LS_BASEURL = G.U.GetT("SERVERLINK", true);
-            // Credentials are inserted by plain string replacement, so a quote or backslash in the
-            // user or password would break the JSON.
+            // Quotes and backslashes in the user or password are escaped for the JSON, and the
+            // password fills only the ,"PW" slot, so a user name holding PW stays whole.
             String Q = "{\"method\":\"get_session_key\",\"params\":[\"USER\",\"PW\"],\"id\":1}";
-            Q = Q.Replace("USER", G.U.GetT("USER", true));
+            Q = Q.Replace("USER", G.U.GetT("USER", true).Replace("\\", "\\\\").Replace("\"", "\\\""));
             A = G.U.GetT("PASWOORD", true);
             // The password is stored encoded and decoded with G.AES before it is sent.
             A = G.AES.DECODEB64(A);
-            Q = Q.Replace("PW", A);
+            Q = Q.Replace(",\"PW\"", ",\"" + A.Replace("\\", "\\\\").Replace("\"", "\\\"") + "\"");
             String RESP = G.JSON.SEND_COMMAND(Q);
             if (RESP.Contains("Invalid user name or password") || RESP.StartsWith("ERROR"))
             {

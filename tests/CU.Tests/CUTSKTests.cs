@@ -86,10 +86,10 @@ namespace CU.Tests
 
         // A survey folder as a load from the server leaves it: server settings, labels, a scoring
         // script that steps through every row, and the merge key and label.
-        static void SURVEY(string NAME, string SID, string LINK, string LABEL, string COLS)
+        static void SURVEY(string NAME, string SID, string LINK, string LABEL, string COLS, string USER = "tester", string PW = "geheim")
         {
             G.U.SetT("CURRENTENQDIR", NAME);
-            foreach (string[] KV in new[] { new[] { "SERVERLINK", LINK }, new[] { "USER", "tester" }, new[] { "PASWOORD", G.AES.ENCODEB64("geheim") },
+            foreach (string[] KV in new[] { new[] { "SERVERLINK", LINK }, new[] { "USER", USER }, new[] { "PASWOORD", G.AES.ENCODEB64(PW) },
                 new[] { "ENQSID", SID }, new[] { "MERGEKEY", "KEY" }, new[] { "MERGELABEL", LABEL } })
                 G.U.SetT(KV[0], KV[1], true);
             G.U.WriteText("LABELS.txt", string.Join("=-\n", ("id token submitdate KEY GESLACHT LEEFTIJD " + COLS).Split(' ')) + "=-\n", UtilityClass.MAP.ENQ);
@@ -104,11 +104,17 @@ namespace CU.Tests
             G.P.CSVDELIM = ";";
             G.U.SetT("FAST_RELOAD", "|&VOOR|&NA", true);
             G.U.SetT("MERGEENQUETES", "|VOOR|NA", true);
-            using (LANLETEC.Tests.SURVEYSERVER S = new LANLETEC.Tests.SURVEYSERVER())
+            // NA is read by a user whose name holds PW and whose password holds a quote and a backslash.
+            string DATA = Path.Combine(G.ROOTDIR, "SERVERDATA");
+            new Microsoft.VisualBasic.Devices.Computer().FileSystem.CopyDirectory(LANLETEC.Tests.SURVEYSERVER.DATA, DATA);
+            File.WriteAllText(Path.Combine(DATA, "users.json"), "{\"users\": {\"tester\": \"geheim\", \"JPWouters\": \"ge\\\"he\\\\im\"}}");
+            string F = Path.Combine(DATA, "surveys", "654321.json");
+            File.WriteAllText(F, File.ReadAllText(F).Replace("\"owners\": [\"tester\"", "\"owners\": [\"JPWouters\""));
+            using (LANLETEC.Tests.SURVEYSERVER S = new LANLETEC.Tests.SURVEYSERVER(3, DATA))
             using (DIALOGS D = new DIALOGS())
             {
                 SURVEY("VOOR", "123456", S.LINK, "V", "STEM[SQ001] STEM[SQ002] STEM[SQ003] STEM[SQ004] ENERGIE[SQ001] ENERGIE[SQ002] ENERGIE[SQ003] ENERGIE[SQ004] TEVREDEN OPMERK");
-                SURVEY("NA", "654321", S.LINK, "N", "PIJN[SQ001] PIJN[SQ002] PIJN[SQ003] PIJN[SQ004] WERK UREN");
+                SURVEY("NA", "654321", S.LINK, "N", "PIJN[SQ001] PIJN[SQ002] PIJN[SQ003] PIJN[SQ004] WERK UREN", "JPWouters", "ge\"he\\im");
                 G.U.SetT("CURRENTENQDIR", "###MERGE_T");
                 new MERGE().RELOAD();
                 Assert.Contains("NA bijgewerkt", D.TEXTS);

@@ -203,8 +203,7 @@ Public Class SERVERJOBSTests
             START(S.LINK, "JPWouters", "ge""he\im")
             PROJECT("123456", "Welzijn voormeting")
             Using D As New DIALOGS()
-                ' The step itself: the contact check that MENU_LOADresponses makes first is FENVONEX's.
-                Assert.True(LANLETEC.G.MAIN_PROJECT.GetType().GetMethod("GETRESPONSES_JSON", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(LANLETEC.G.MAIN_PROJECT, Nothing))
+                Assert.True(LANLETEC.G.MAIN_PROJECT.MENU_LOADresponses())
                 Assert.Empty(D.TEXTS)
             End Using
             Assert.True(File.Exists(P.GetFULLNAMEinENQ("RESPONSDATA_long.TXT")))
