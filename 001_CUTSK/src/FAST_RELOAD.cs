@@ -160,18 +160,17 @@ namespace CUTSK
                 {
                     ERROR = "long data not loaded";
                     G.U.ShowAlert(ERROR);
-                    return false;
                 }
             }
             else
             {
                 ERROR = "short data not loaded";
-                return false;
             }
+            // The session is released whether the exports worked or not.
             Q = "{\"method\":\"release_session_key\",\"params\":[\"sessionid\"],\"id\":1}";
             Q = Q.Replace("sessionid", sessionid);
             RESP = G.JSON.SEND_COMMAND(Q);
-            return true;
+            return ERROR == "responses loaded";
         }
         /// <summary>
         /// mode is "short" or "long". Each export is written twice, as RESPONSDATA_&lt;mode&gt;.TXT
