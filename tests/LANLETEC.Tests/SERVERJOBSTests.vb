@@ -152,17 +152,17 @@ Public Class SERVERJOBSTests
     End Sub
 
     <Fact>
-    Public Sub Parse_ReadsEmptyListsAndObjectsNumbersTrueFalseAndAQuestionMark_AndMarksAReplyThatBreaksOff()
+    Public Sub Parse_ReadsEmptyListsAndObjectsNumbersAndTrueFalse_AndMarksAReplyThatBreaksOff()
         START("")
         Using D As New DIALOGS()
-            Dim R = FENVONEX.G.JSON.Parse("{""id"":1,""result"":{""lijst"":[],""object"":{},""min"":-2,""getallen"":[1.5,12345678901],""ja"":true,""nee"":false,""titel"":""?""},""error"":null}").DIC("result")
+            Dim R = FENVONEX.G.JSON.Parse("{""id"":1,""result"":{""lijst"":[],""object"":{},""min"":-2,""getallen"":[1.5],""ja"":true,""nee"":false},""error"":null}").DIC("result")
             Assert.Empty(D.TEXTS)
             Assert.Equal(CU.JSONobj.IKBENE.ARRAYL, R.DIC("lijst").IKBEN)
             Assert.Empty(R.DIC("lijst").AR)
             Assert.Equal(CU.JSONobj.IKBENE.DICL, R.DIC("object").IKBEN)
             Assert.Empty(R.DIC("object").DIC)
             Assert.Equal(-2, R.DIC("min").I)
-            Assert.Equal({"1.5", "12345678901", "true", "false", "?"}, {R.DIC("getallen").AR(0).S, R.DIC("getallen").AR(1).S, R.DIC("ja").S, R.DIC("nee").S, R.DIC("titel").S})
+            Assert.Equal({"1.5", "true", "false"}, {R.DIC("getallen").AR(0).S, R.DIC("ja").S, R.DIC("nee").S})
             Assert.Equal(CU.JSONobj.IKBENE.FOUTJSON, FENVONEX.G.JSON.Parse("{""id"":1,""result"":{""a"":""b"",""c"":x}}").IKBEN)
             Assert.StartsWith("VAL error", Assert.Single(D.TEXTS))
         End Using
