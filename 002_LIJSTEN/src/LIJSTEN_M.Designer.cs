@@ -20,7 +20,7 @@ namespace LIJSTEN
             this.M_LIJSTEN_OPEN = new System.Windows.Forms.ToolStripMenuItem();
             this.M_LIJSTEN_CLOSE = new System.Windows.Forms.ToolStripMenuItem();
             this.M_LIJSTEN_ENCRYPTED = new System.Windows.Forms.ToolStripMenuItem();
-            this.M_LIJSTEN_IMPORTTSV = new System.Windows.Forms.ToolStripMenuItem();
+            this.M_LIJSTEN_IMPORTEXCEL = new System.Windows.Forms.ToolStripMenuItem();
             this.M_TERUG = new System.Windows.Forms.ToolStripMenuItem();
             this.M_SETUP = new System.Windows.Forms.ToolStripMenuItem();
             this.M_SETUP_TOKENCOL = new System.Windows.Forms.ToolStripMenuItem();
@@ -51,7 +51,7 @@ namespace LIJSTEN
             this.M_LIJSTEN_OPEN,
             this.M_LIJSTEN_CLOSE,
             this.M_LIJSTEN_ENCRYPTED,
-            this.M_LIJSTEN_IMPORTTSV});
+            this.M_LIJSTEN_IMPORTEXCEL});
             this.M_LIJSTEN.Name = "M_LIJSTEN";
             this.M_LIJSTEN.Size = new System.Drawing.Size(53, 20);
             this.M_LIJSTEN.Text = "Lijsten";
@@ -77,12 +77,12 @@ namespace LIJSTEN
             this.M_LIJSTEN_ENCRYPTED.Text = "Veiligheid";
             this.M_LIJSTEN_ENCRYPTED.Click += new System.EventHandler(this.M_LIJSTEN_ENCRYPTED_Click);
             // 
-            // M_LIJSTEN_IMPORTTSV
+            // M_LIJSTEN_IMPORTEXCEL
             // 
-            this.M_LIJSTEN_IMPORTTSV.Name = "M_LIJSTEN_IMPORTTSV";
-            this.M_LIJSTEN_IMPORTTSV.Size = new System.Drawing.Size(249, 22);
-            this.M_LIJSTEN_IMPORTTSV.Text = "Import velden uit EXCEL (xlsx) file";
-            this.M_LIJSTEN_IMPORTTSV.Click += new System.EventHandler(this.M_LIJSTEN_IMPORTEXCEL_Click);
+            this.M_LIJSTEN_IMPORTEXCEL.Name = "M_LIJSTEN_IMPORTEXCEL";
+            this.M_LIJSTEN_IMPORTEXCEL.Size = new System.Drawing.Size(249, 22);
+            this.M_LIJSTEN_IMPORTEXCEL.Text = "Import velden uit EXCEL (xlsx) file";
+            this.M_LIJSTEN_IMPORTEXCEL.Click += new System.EventHandler(this.M_LIJSTEN_IMPORTEXCEL_Click);
             // 
             // M_TERUG
             // 
@@ -179,7 +179,7 @@ namespace LIJSTEN
         private System.Windows.Forms.ToolStripMenuItem M_LIJSTEN_CLOSE;
         private System.Windows.Forms.ToolStripMenuItem M_LIJSTEN_ENCRYPTED;
         private System.Windows.Forms.DataGridViewTextBoxColumn DataGridViewTextBoxColumn3;
-        private System.Windows.Forms.ToolStripMenuItem M_LIJSTEN_IMPORTTSV;
+        private System.Windows.Forms.ToolStripMenuItem M_LIJSTEN_IMPORTEXCEL;
         private System.Windows.Forms.ToolStripMenuItem M_SETUP;
         private System.Windows.Forms.ToolStripMenuItem M_SETUP_TOKENCOL;
         private System.Windows.Forms.ToolStripMenuItem M_SETUP_EMAILCOL;
