@@ -25,7 +25,7 @@ namespace LIJSTEN
             this.M_SETUP = new System.Windows.Forms.ToolStripMenuItem();
             this.M_SETUP_TOKENCOL = new System.Windows.Forms.ToolStripMenuItem();
             this.M_SETUP_EMAILCOL = new System.Windows.Forms.ToolStripMenuItem();
-            this.M_SETUP_EXECLFILE = new System.Windows.Forms.ToolStripMenuItem();
+            this.M_SETUP_EXCELFILE = new System.Windows.Forms.ToolStripMenuItem();
             this.TABEL = new System.Windows.Forms.DataGridView();
             this.DataGridViewTextBoxColumn3 = new System.Windows.Forms.DataGridViewTextBoxColumn();
             this.M_SETUP_SHEETNR = new System.Windows.Forms.ToolStripMenuItem();
@@ -97,7 +97,7 @@ namespace LIJSTEN
             this.M_SETUP_TOKENCOL,
             this.M_SETUP_EMAILCOL,
             this.M_SETUP_SHEETNR,
-            this.M_SETUP_EXECLFILE});
+            this.M_SETUP_EXCELFILE});
             this.M_SETUP.Name = "M_SETUP";
             this.M_SETUP.Size = new System.Drawing.Size(148, 20);
             this.M_SETUP.Text = "Lijst instellingen (EXCEL)";
@@ -116,12 +116,12 @@ namespace LIJSTEN
             this.M_SETUP_EMAILCOL.Text = "Nummer E-mail kolom";
             this.M_SETUP_EMAILCOL.Click += new System.EventHandler(this.M_SETUP_EMAILCOL_Click);
             // 
-            // M_SETUP_EXECLFILE
+            // M_SETUP_EXCELFILE
             // 
-            this.M_SETUP_EXECLFILE.Name = "M_SETUP_EXECLFILE";
-            this.M_SETUP_EXECLFILE.Size = new System.Drawing.Size(216, 22);
-            this.M_SETUP_EXECLFILE.Text = "Load/Reload EXCEL data";
-            this.M_SETUP_EXECLFILE.Click += new System.EventHandler(this.M_SETUP_EXECLFILE_Click);
+            this.M_SETUP_EXCELFILE.Name = "M_SETUP_EXCELFILE";
+            this.M_SETUP_EXCELFILE.Size = new System.Drawing.Size(216, 22);
+            this.M_SETUP_EXCELFILE.Text = "Load/Reload EXCEL data";
+            this.M_SETUP_EXCELFILE.Click += new System.EventHandler(this.M_SETUP_EXCELFILE_Click);
             // 
             // TABEL
             // 
@@ -183,7 +183,7 @@ namespace LIJSTEN
         private System.Windows.Forms.ToolStripMenuItem M_SETUP;
         private System.Windows.Forms.ToolStripMenuItem M_SETUP_TOKENCOL;
         private System.Windows.Forms.ToolStripMenuItem M_SETUP_EMAILCOL;
-        private System.Windows.Forms.ToolStripMenuItem M_SETUP_EXECLFILE;
+        private System.Windows.Forms.ToolStripMenuItem M_SETUP_EXCELFILE;
         private System.Windows.Forms.ToolStripMenuItem M_SETUP_SHEETNR;
     }
 }

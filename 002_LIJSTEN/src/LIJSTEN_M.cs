@@ -52,7 +52,7 @@ namespace LIJSTEN
             T = G.U.GetT("LIJSTEN_SHEET", false);
             M_SETUP_SHEETNR.Text = "EXCEL Sheet is  " + T;
             T = G.U.GetT("LIJSTEN_EXCELFILE", false);
-            M_SETUP_EXECLFILE.Text = "EXCEL File is  " + T;
+            M_SETUP_EXCELFILE.Text = "EXCEL File is  " + T;
 
         }
 
@@ -384,7 +384,7 @@ namespace LIJSTEN
             MENUupdate();
         }
 
-        void M_SETUP_EXECLFILE_Click(object sender, EventArgs e)
+        void M_SETUP_EXCELFILE_Click(object sender, EventArgs e)
         {
             String FileNaam = G.U.SelectFile("Geef de excel.xlsx file", "");
             G.U.SetT("LIJSTEN_EXCELFILE", FileNaam, false);
