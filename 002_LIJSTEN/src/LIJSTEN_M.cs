@@ -355,9 +355,9 @@ namespace LIJSTEN
             if (N == "") return;
 
             // A non-numeric answer cancels as an empty one does.
-            if (!int.TryParse(N, out int things)) return;
+            if (!int.TryParse(N, out int NR)) return;
 
-            G.U.SetI("LIJSTEN_TOKENCOL", things, false);
+            G.U.SetI("LIJSTEN_TOKENCOL", NR, false);
 
             MENUupdate();
         }
@@ -366,9 +366,9 @@ namespace LIJSTEN
         {
             string N = G.U.GetInputBox(G.U.GetI("LIJSTEN_EMAILCOL", false).ToString(), "Geef de nummer van de Email kolom in uw .xlsx(excel) file (eerste is 0)");
             if (N == "") return;
-            if (!int.TryParse(N, out int things)) return;
+            if (!int.TryParse(N, out int NR)) return;
 
-            G.U.SetI("LIJSTEN_EMAILCOL", things, false);
+            G.U.SetI("LIJSTEN_EMAILCOL", NR, false);
             MENUupdate();
 
         }
@@ -378,9 +378,9 @@ namespace LIJSTEN
             // This prompt says sheets start at 1, while the menu text set up for this item says 0.
             string N = G.U.GetInputBox(G.U.GetI("LIJSTEN_SHEET", false).ToString(), "Geef de nummer van de Sheet in de EXCEL file (start van 1)");
             if (N == "") return;
-            if (!int.TryParse(N, out int things)) return;
+            if (!int.TryParse(N, out int NR)) return;
 
-            G.U.SetI("LIJSTEN_SHEET", things, false);
+            G.U.SetI("LIJSTEN_SHEET", NR, false);
             MENUupdate();
         }
 
