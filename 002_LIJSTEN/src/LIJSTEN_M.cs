@@ -375,7 +375,8 @@ namespace LIJSTEN
 
         void M_SETUP_SHEETNR_Click(object sender, EventArgs e)
         {
-            // This prompt says sheets start at 1, while the menu text set up for this item says 0.
+            // Sheets count from 1 (GetSheet reads sheet<n>.xml), as this prompt says; the menu text
+            // set up for this item says 0.
             string N = G.U.GetInputBox(G.U.GetI("LIJSTEN_SHEET", false).ToString(), "Geef de nummer van de Sheet in de EXCEL file (start van 1)");
             if (N == "") return;
             if (!int.TryParse(N, out int NR)) return;
