@@ -65,7 +65,7 @@ Public Class JAVESCRIPTclass 'JAVESC jvs javesc
         Dim ROOT As XmlElement
         '-------------------------------------------------------set FUNKFILE
         PARNUMBER = NUMBER
-        Dim FILNAAM As String = CU.G.U.GetMAP("PAR" & PARNUMBER & ".XML", CType(0, CU.UtilityClass.MAP))
+        Dim FILNAAM As String = CU.G.U.GetMAP("PAR" & PARNUMBER & ".XML", CU.UtilityClass.MAP.ENQ)
         PAR_XML.Clear()
         PAR_GRAF.Clear()
         ' If the file is missing, both lists stay empty and loading still reports success.
@@ -114,7 +114,7 @@ Public Class JAVESCRIPTclass 'JAVESC jvs javesc
         Dim TEX As String = "<?xml version=""1.0""?><!DOCTYPE XML[]><XML></XML>"
 
         ' Writes to the file of the last LoadParameters number. Keys come out in SortedList order.
-        Dim FILNAAM As String = CU.G.U.GetMAP("PAR" & PARNUMBER & ".XML", CType(0, CU.UtilityClass.MAP))
+        Dim FILNAAM As String = CU.G.U.GetMAP("PAR" & PARNUMBER & ".XML", CU.UtilityClass.MAP.ENQ)
         DOC.LoadXml(TEX)
         '  versienummer
         ROOT = DOC.DocumentElement
@@ -161,7 +161,7 @@ Public Class JAVESCRIPTclass 'JAVESC jvs javesc
         RDBCALC.LOAD("", True, "")
 
 
-        SCRIPTTEKST = CU.G.U.GetText(SCORINGFILENAME, "", "", False, CType(6, CU.UtilityClass.MAP))
+        SCRIPTTEKST = CU.G.U.GetText(SCORINGFILENAME, "", "", False, CU.UtilityClass.MAP.DATAMAP)
         If SCRIPTTEKST = "" Then
             MsgBox(" no script found")
             Return False
