@@ -217,7 +217,7 @@ Public Class JAVESCRIPTclass 'JAVESC jvs javesc
         COUNTDWN = 10000
         STATUS = "IDLE"
         COLOUT.Clear()
-        Dim TEKST As String = EvaluateJava()
+        EvaluateJava()
 
         If STATUS <> "OK" Then
             MsgBox(" aborted with: " & STATUS)
@@ -255,7 +255,6 @@ Public Class JAVESCRIPTclass 'JAVESC jvs javesc
         Dim TEXOY As String = TEXOX.Replace("S.SPSS2(", "window.external.SPSS2(")
         Dim TEXOZ As String = TEXOY.Replace("S.SPSS3(", "window.external.SPSS3(")
         Dim TEXOBC As String = TEXOZ.Replace("S.SPSS_TSK(", "window.external.SPSS_TSK(")
-        Dim TEXOA As String = TEXOBC
         ' Any script error that is not caught inside the script reaches jerror, which puts the
         ' message in STATUS. Callers then see a STATUS other than "OK" and report failure.
         TAIL = "}catch(err){window.external.jerror(err.message);} } </script></head><body ></body></html>"
@@ -263,7 +262,7 @@ Public Class JAVESCRIPTclass 'JAVESC jvs javesc
         ' one. EvaluateJava loads whatever file LoadJava wrote last.
         Dim FILE As String = My.Application.Info.DirectoryPath & "\t.html"
         Dim F As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(FILE, False)
-        F.Write(HEAD & TEXOA & vbCrLf & TAIL)
+        F.Write(HEAD & TEXOBC & vbCrLf & TAIL)
         F.Close()
         HTMLFN = FILE
     End Sub
@@ -510,8 +509,7 @@ Public Class JAVESCRIPTclass 'JAVESC jvs javesc
             If Not PAR_XML.ContainsKey(LSLAB) Then
                 Return ""
             Else
-                Dim PARTEXT As String = PAR_XML.Item(LSLAB)
-                Return PARTEXT
+                Return PAR_XML.Item(LSLAB)
             End If
         End If
         PAR_XML(LSLAB) = MVAL
