@@ -439,7 +439,6 @@ Public Class JSONClass
 
     Public Function Parse(ByVal TIN As String) As CU.JSONobj
         Dim AR As New CU.JSONobj
-        Dim ANS As New CU.JSONobj
 
         FORDUMP = TIN
         JS = TIN
@@ -458,8 +457,7 @@ Public Class JSONClass
         End If
         ' ParseAndAddJSON adds the root object to the wrapper list before filling it, so element 0
         ' is returned even when parsing stopped partway, then marked FOUTJSON.
-        ANS = AR.AR(0)
-        Return ANS
+        Return AR.AR(0)
     End Function
 
     Public Function Contact() As Boolean
@@ -486,14 +484,14 @@ Public Class JSONClass
         Return False
     End Function
     Private Sub Contact1()
-        Dim S, HC, BA64, T As String
+        Dim S, HC, PW, T As String
         Dim AR, ARANS As CU.JSONobj
         G.JSON.LS_BASEURL = G.P.SERVERLINK
 
         S = "{""method"":""get_session_key"",""params"":[""USER"",""PW""],""id"":1}"
-        BA64 = G.AES.DECODEB64(G.P.PASSWORD)
+        PW = G.AES.DECODEB64(G.P.PASSWORD)
         ' Both placeholders are filled in one Replace, so neither value is searched for the other.
-        S = S.Replace("[""USER"",""PW""]", "[""" & JsonEscape(G.P.USER) & """,""" & JsonEscape(BA64) & """]")
+        S = S.Replace("[""USER"",""PW""]", "[""" & JsonEscape(G.P.USER) & """,""" & JsonEscape(PW) & """]")
 
         HC = G.JSON.SEND_COMMAND(S)
         If HC = "" Then RETURNSTATUS = 3 : MsgBox("Het lijkt alsof JSON RPC niet aan staat") : Exit Sub
