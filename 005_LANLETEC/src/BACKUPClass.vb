@@ -53,7 +53,7 @@ Public Class BACKUPClass
             G.MAIN.Text = SID & " started"
             If Not FENVONEX.G.JSON.Contact() Then Exit For
             P.ENQSID = SID
-            CURRENTBACKUPENQMAP = CURRENTBACKUPMAP & "\" & FENVONEX.G.U.GetandCheckCURRENENQ(SID, ENQUETES(SID), CURRENTBACKUPMAINNAME)
+            CURRENTBACKUPENQMAP = CURRENTBACKUPMAP & "\" & FENVONEX.G.U.GetandCheckCURRENTENQ(SID, ENQUETES(SID), CURRENTBACKUPMAINNAME)
             If Not U.DirectoryExists(CURRENTBACKUPENQMAP) Then
                 If Not U.CreateDirectory(CURRENTBACKUPENQMAP, CU.UtilityClass.MAP.STREAMMAP) Then
                     MsgBox("kan " & CURRENTBACKUPENQMAP & "niet maken")

@@ -180,7 +180,7 @@ Public Class UtilityClass
         G.P.CURRENTENQDIRPREAMBLE = G.P.CURRENTENQDIRPREAMBLE.Replace("&", "")
         G.P.CURRENTENQDIRPREAMBLE = G.P.CURRENTENQDIRPREAMBLE.Replace(" ", "_")
         G.P.CURRENTENQDIRPREAMBLE = G.P.CURRENTENQDIRPREAMBLE.Replace(":", "_")
-        ' Must stay equal to GetandCheckCURRENENQ(ENQSID, ENQNAME, GetandCheckCURRENTUSER()), so
+        ' Must stay equal to GetandCheckCURRENTENQ(ENQSID, ENQNAME, GetandCheckCURRENTUSER()), so
         ' change all three together.
         G.P.CURRENTENQDIR = S & "_" & U & "_" & G.P.ENQSID & "_" & V
         G.P.CURRENTENQDIR = G.P.CURRENTENQDIR.Replace("?", "")
@@ -224,7 +224,7 @@ Public Class UtilityClass
     ''' CURRENTNAME is expected from GetandCheckCURRENTUSER. The cleanup runs again on the whole
     ''' result, so it matches CURRENTENQDIR.
     ''' </summary>
-    Public Function GetandCheckCURRENENQ(ByVal ENQSID As String, ByVal NAAM As String, ByVal CURRENTNAME As String) As String
+    Public Function GetandCheckCURRENTENQ(ByVal ENQSID As String, ByVal NAAM As String, ByVal CURRENTNAME As String) As String
         Dim V As String = NAAM.Replace("_", "")
         Dim CURRENTENQ As String = CURRENTNAME & "_" & ENQSID & "_" & V
         CURRENTENQ = CURRENTENQ.Replace("?", "")
