@@ -15,14 +15,14 @@ Public Class XMLPLUSClass
         Dim xml As New XmlDocument()
         xml.LoadXml(TOUT)
         Dim oElement As XmlElement
-        Dim nodeList As XmlElement = xml.DocumentElement
+        Dim ROOT As XmlElement = xml.DocumentElement
         For Each KEY In D.Keys
             oElement = xml.CreateElement("N")
             oElement.SetAttribute("K", KEY)
             ' Values are read as strings, so the list must hold strings.
             VAL = D(KEY)
             oElement.SetAttribute("V", VAL)
-            nodeList.AppendChild(oElement)
+            ROOT.AppendChild(oElement)
         Next
         VAL = xml.InnerXml
         Return VAL
@@ -40,11 +40,11 @@ Public Class XMLPLUSClass
         Dim xml As New XmlDocument()
         xml.XmlResolver = Nothing
         xml.LoadXml(RAW)
-        Dim nodeList As XmlElement = xml.DocumentElement
+        Dim ROOT As XmlElement = xml.DocumentElement
 
         Dim xN As XmlElement
         Dim KEY, VAL As String
-        For Each xN In nodeList.ChildNodes
+        For Each xN In ROOT.ChildNodes
             KEY = xN.GetAttribute("K")
             VAL = xN.GetAttribute("V")
             OUTC.Add(KEY, VAL)
@@ -134,7 +134,7 @@ Public Class XMLPLUSClass
 
     End Function
 
-    Public Function GetNUMCATindexLOAD(ByVal strCUMCAT As String) As List(Of List(Of Double))
+    Public Function GetNUMCATindexLOAD(ByVal strNUMCAT As String) As List(Of List(Of Double))
         Dim lijst As New List(Of List(Of Double))
         Dim CATITEM As List(Of Double)
         Dim V1, V2, VOUD As Double
@@ -143,27 +143,27 @@ Public Class XMLPLUSClass
         ' "0TOT18;18TOT40" gives the pairs (0,18) and (18,40). Each start must be below its end,
         ' not below the previous end, and the first not below -10000; touching ranges are allowed.
         ' Any other T or an empty piece, such as from a trailing ";", returns Nothing.
-        Dim P() As String = strCUMCAT.Split(";")
+        Dim P() As String = strNUMCAT.Split(";")
         For Each S In P
             'bvb 0TOT18
             Dim Q As String = S.Replace("TOT", "T")
             Dim R() As String = Q.Split("T")
             If R.Length <> 2 Then
-                MsgBox(strCUMCAT & " is verkeerd")
+                MsgBox(strNUMCAT & " is verkeerd")
                 Return Nothing
             End If
             If Not (IsNumeric(R(0)) And IsNumeric(R(1))) Then
-                MsgBox(strCUMCAT & " is verkeerd")
+                MsgBox(strNUMCAT & " is verkeerd")
                 Return Nothing
             End If
             V1 = R(0)
             V2 = R(1)
             If (V1 >= V2) Then
-                MsgBox(strCUMCAT & " getal volgorde is verkeerd")
+                MsgBox(strNUMCAT & " getal volgorde is verkeerd")
                 Return Nothing
             End If
             If (V1 < VOUD) Then
-                MsgBox(strCUMCAT & " getal volgorde is verkeerd")
+                MsgBox(strNUMCAT & " getal volgorde is verkeerd")
                 Return Nothing
             End If
             VOUD = V2
