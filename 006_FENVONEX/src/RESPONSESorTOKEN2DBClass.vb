@@ -101,11 +101,11 @@ Public Class RESPONSESorTOKEN2DBClass
         Dim I, J, AANTALRECS, aantalcolsCAT, RECNRr As Integer
         Dim TEKSTCOLSRIJ1 As Collection
         Dim LABELCATS As Boolean
-        Dim LABELSW As IO.StreamReader
+        Dim LABELSR As IO.StreamReader
         Dim LABELVALUES As New SortedList       ' van GemUit  -----  omzetten in GemUitname case behalve
 
         'long
-        Dim regel2REC2COLS As String
+        Dim LONGVALUE As String
 
 
         If Not My.Computer.FileSystem.FileExists(FNSHORT) Then
@@ -144,12 +144,12 @@ Public Class RESPONSESorTOKEN2DBClass
         aantalcolsCAT = TEKSTCOLSRIJ1.Count()
         '   ATTENTION skipping first line header fnlong an data in short file
         If LABELCATS Then
-            LABELSW = My.Computer.FileSystem.OpenTextFileReader(LABELNAME)
-            RECSCSV = LABELSW.ReadToEnd
+            LABELSR = My.Computer.FileSystem.OpenTextFileReader(LABELNAME)
+            RECSCSV = LABELSR.ReadToEnd
             RECSCSV = RECSCSV.Replace(vbCr, "")
             ' Each label line is name=label. A label of "-" keeps the name unchanged.
             REGELS = RECSCSV.Split(vbLf)
-            LABELSW.Close()
+            LABELSR.Close()
             For Each R In REGELS
                 If R.Trim = "" Or Not R.Contains("=") Then Continue For
                 INPUTREGEL = R.Split("=")
@@ -162,12 +162,12 @@ Public Class RESPONSESorTOKEN2DBClass
         End If
 
         Dim RECROWS As Collection
-        Dim REC1rec2 As Collection
+        Dim RECROWSLONG As Collection
 
         '    'load 1d file short
         For I = 2 To AANTALRECS
             RECROWS = ROWCOLSSHORT(I)
-            REC1rec2 = ROWCOLSLONG(I)
+            RECROWSLONG = ROWCOLSLONG(I)
             If Not RECROWS.Count >= 2 Then Continue For
 
             If Not RECROWS.Count = aantalcolsCAT Then
@@ -182,13 +182,13 @@ Public Class RESPONSESorTOKEN2DBClass
             RDB.D("LSDBCHANGED", "-")
             For J = 1 To aantalcolsCAT
                 CATshortName = CStr(RECROWS.Item(J)) 'voor de CHANGED is handig
-                regel2REC2COLS = CStr(REC1rec2.Item(J))
+                LONGVALUE = CStr(RECROWSLONG.Item(J))
                 CATlong = CStr(TEKSTCOLSRIJ1.Item(J))
 
                 If Not SELSLIST = "" Then                                   'tegen &
                     ' Columns listed with a leading "&" in the select file take their value from
                     ' the long file instead of the short one.
-                    If (SELSLIST & "|").Contains("|&" & CATlong & "|") Then CATshortName = regel2REC2COLS
+                    If (SELSLIST & "|").Contains("|&" & CATlong & "|") Then CATshortName = LONGVALUE
                 End If
 
                 VE = ""
