@@ -305,7 +305,7 @@ Public Class JAVESCRIPTclass 'JAVESC jvs javesc
         ' so STATUS holds that message, not necessarily MVAL.
         Throw New Exception(MVAL)
     End Function
-    '  get numeric of variable from RDBTIME  RDBTEXT RDBCALC
+    '  get numeric of variable from RDBCURRENT, else RDBCALC
     '  output saved in STATUS
     Public Function E(ByVal LSLAB As String) As Integer
         Dim TEX As String
@@ -322,7 +322,7 @@ Public Class JAVESCRIPTclass 'JAVESC jvs javesc
             Return IVAL
         End If
 
-        '-------------------------------RDBCALC eerst
+        '-------------------------------dan RDBCALC
         If RDBCALC.K2X.ContainsKey(LSLAB) Then
             STATUS = "OK"
             TEX = RDBCALC.D(LSLAB)
@@ -342,7 +342,7 @@ Public Class JAVESCRIPTclass 'JAVESC jvs javesc
         SERR("var: " & LSLAB & " not found")
         Return 0
     End Function
-    '  get text of variable from RDBTIME  RDBTEXT RDBCALC
+    '  get text of variable from RDBCURRENT, else RDBCALC
     '  output saved in STATUS as "OK"
     Public Function T(ByVal LSLAB As String) As String
         Dim TEX As String
@@ -353,7 +353,7 @@ Public Class JAVESCRIPTclass 'JAVESC jvs javesc
             Return TEX
         End If
 
-        '-------------------------------RDBCALC eerst
+        '-------------------------------dan RDBCALC
         If RDBCALC.K2X.ContainsKey(LSLAB) Then
             TEX = RDBCALC.D(LSLAB)
             STATUS = "OK"
@@ -373,8 +373,7 @@ Public Class JAVESCRIPTclass 'JAVESC jvs javesc
         STATUS = "OK"
         Return "OK"
     End Function
-    '  pasa start
-    'zet velden in RDBTEXT van het element op coloumns
+    '  order the WA rows of COLOUT by SORTSTRING into COLOUTSORT
     Public Function SORT() As Boolean
         Dim SORTVELD As String
         Dim AANT As Integer
