@@ -65,7 +65,7 @@ Public Class JAVESCRIPTclass 'JAVESC jvs javesc
         Dim ROOT As XmlElement
         '-------------------------------------------------------set FUNKFILE
         PARNUMBER = NUMBER
-        Dim FILNAAM As String = CU.G.U.GetMAP("PAR" & PARNUMBER & ".XML", CType(0, CU.UtilityClass.MAP))
+        Dim FILNAAM As String = CU.G.U.GetMAP("PAR" & PARNUMBER & ".XML", CU.UtilityClass.MAP.ENQ)
         PAR_XML.Clear()
         PAR_GRAF.Clear()
         ' If the file is missing, both lists stay empty and loading still reports success.
@@ -114,7 +114,7 @@ Public Class JAVESCRIPTclass 'JAVESC jvs javesc
         Dim TEX As String = "<?xml version=""1.0""?><!DOCTYPE XML[]><XML></XML>"
 
         ' Writes to the file of the last LoadParameters number. Keys come out in SortedList order.
-        Dim FILNAAM As String = CU.G.U.GetMAP("PAR" & PARNUMBER & ".XML", CType(0, CU.UtilityClass.MAP))
+        Dim FILNAAM As String = CU.G.U.GetMAP("PAR" & PARNUMBER & ".XML", CU.UtilityClass.MAP.ENQ)
         DOC.LoadXml(TEX)
         '  versienummer
         ROOT = DOC.DocumentElement
@@ -161,7 +161,7 @@ Public Class JAVESCRIPTclass 'JAVESC jvs javesc
         RDBCALC.LOAD("", True, "")
 
 
-        SCRIPTTEKST = CU.G.U.GetText(SCORINGFILENAME, "", "", False, CType(6, CU.UtilityClass.MAP))
+        SCRIPTTEKST = CU.G.U.GetText(SCORINGFILENAME, "", "", False, CU.UtilityClass.MAP.DATAMAP)
         If SCRIPTTEKST = "" Then
             MsgBox(" no script found")
             Return False
@@ -217,7 +217,7 @@ Public Class JAVESCRIPTclass 'JAVESC jvs javesc
         COUNTDWN = 10000
         STATUS = "IDLE"
         COLOUT.Clear()
-        Dim TEKST As String = EvaluateJava()
+        EvaluateJava()
 
         If STATUS <> "OK" Then
             MsgBox(" aborted with: " & STATUS)
@@ -255,7 +255,6 @@ Public Class JAVESCRIPTclass 'JAVESC jvs javesc
         Dim TEXOY As String = TEXOX.Replace("S.SPSS2(", "window.external.SPSS2(")
         Dim TEXOZ As String = TEXOY.Replace("S.SPSS3(", "window.external.SPSS3(")
         Dim TEXOBC As String = TEXOZ.Replace("S.SPSS_TSK(", "window.external.SPSS_TSK(")
-        Dim TEXOA As String = TEXOBC
         ' Any script error that is not caught inside the script reaches jerror, which puts the
         ' message in STATUS. Callers then see a STATUS other than "OK" and report failure.
         TAIL = "}catch(err){window.external.jerror(err.message);} } </script></head><body ></body></html>"
@@ -263,7 +262,7 @@ Public Class JAVESCRIPTclass 'JAVESC jvs javesc
         ' one. EvaluateJava loads whatever file LoadJava wrote last.
         Dim FILE As String = My.Application.Info.DirectoryPath & "\t.html"
         Dim F As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(FILE, False)
-        F.Write(HEAD & TEXOA & vbCrLf & TAIL)
+        F.Write(HEAD & TEXOBC & vbCrLf & TAIL)
         F.Close()
         HTMLFN = FILE
     End Sub
@@ -306,7 +305,7 @@ Public Class JAVESCRIPTclass 'JAVESC jvs javesc
         ' so STATUS holds that message, not necessarily MVAL.
         Throw New Exception(MVAL)
     End Function
-    '  get numeric of variable from RDBTIME  RDBTEXT RDBCALC
+    '  get numeric of variable from RDBCURRENT, else RDBCALC
     '  output saved in STATUS
     Public Function E(ByVal LSLAB As String) As Integer
         Dim TEX As String
@@ -323,7 +322,7 @@ Public Class JAVESCRIPTclass 'JAVESC jvs javesc
             Return IVAL
         End If
 
-        '-------------------------------RDBCALC eerst
+        '-------------------------------dan RDBCALC
         If RDBCALC.K2X.ContainsKey(LSLAB) Then
             STATUS = "OK"
             TEX = RDBCALC.D(LSLAB)
@@ -343,7 +342,7 @@ Public Class JAVESCRIPTclass 'JAVESC jvs javesc
         SERR("var: " & LSLAB & " not found")
         Return 0
     End Function
-    '  get text of variable from RDBTIME  RDBTEXT RDBCALC
+    '  get text of variable from RDBCURRENT, else RDBCALC
     '  output saved in STATUS as "OK"
     Public Function T(ByVal LSLAB As String) As String
         Dim TEX As String
@@ -354,7 +353,7 @@ Public Class JAVESCRIPTclass 'JAVESC jvs javesc
             Return TEX
         End If
 
-        '-------------------------------RDBCALC eerst
+        '-------------------------------dan RDBCALC
         If RDBCALC.K2X.ContainsKey(LSLAB) Then
             TEX = RDBCALC.D(LSLAB)
             STATUS = "OK"
@@ -374,8 +373,7 @@ Public Class JAVESCRIPTclass 'JAVESC jvs javesc
         STATUS = "OK"
         Return "OK"
     End Function
-    '  pasa start
-    'zet velden in RDBTEXT van het element op coloumns
+    '  order the WA rows of COLOUT by SORTSTRING into COLOUTSORT
     Public Function SORT() As Boolean
         Dim SORTVELD As String
         Dim AANT As Integer
@@ -510,8 +508,7 @@ Public Class JAVESCRIPTclass 'JAVESC jvs javesc
             If Not PAR_XML.ContainsKey(LSLAB) Then
                 Return ""
             Else
-                Dim PARTEXT As String = PAR_XML.Item(LSLAB)
-                Return PARTEXT
+                Return PAR_XML.Item(LSLAB)
             End If
         End If
         PAR_XML(LSLAB) = MVAL
