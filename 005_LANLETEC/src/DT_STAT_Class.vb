@@ -72,7 +72,7 @@ Public Class DT_STAT_Class
                 Next
                 VGT /= TE
                 If TE < 2 Then Return "INVALID"
-                'StDev := Sqrt(Sum((Value[i] - Avg) ^ 2) / (Count - 1)); инвалид, если размер выборки <2
+                'StDev := Sqrt(Sum((Value[i] - Avg) ^ 2) / (Count - 1)); INVALID with fewer than 2 values
                 WGT = 0
                 For Each W In LIJST
                     WGT += (W - VGT) * (W - VGT)

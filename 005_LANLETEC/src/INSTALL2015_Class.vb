@@ -214,7 +214,7 @@ Public Class INSTALL2015_Class
 
         For Each SUB1 In My.Computer.FileSystem.GetDirectories(DIRPATH)
             SUB2 = My.Computer.FileSystem.GetName(SUB1)
-            ' The comparison is case-sensitive and applies to nested folders only. The loop at 170
+            ' The comparison is case-sensitive and applies to nested folders only. The loop in CopyDataFiles
             ' does not check for Archive.
             If SUB2 <> "Archive" Then CopyDataFiles_(SUB1, PREAMBLE & "@" & SUB2)
         Next
@@ -293,7 +293,7 @@ Public Class INSTALL2015_Class
         SUB1 = "c:\temp\" & INSTALLNAME & stub & ".SED"
         BUFI = My.Computer.FileSystem.ReadAllBytes(SUB1)
         ' Drops exactly the first three bytes, whatever they are: a 100-byte file (bounds 0..99)
-        ' becomes 97 bytes. The count is tied to what the writer at 224 puts at the start of the
+        ' becomes 97 bytes. The count is tied to what the writer opened above puts at the start of the
         ' file.
         ReDim BUFO(BUFI.GetUpperBound(0) - 3)
         For jj = 0 To BUFI.GetUpperBound(0) - 3
@@ -337,7 +337,7 @@ Public Class INSTALL2015_Class
                 Catch ex As Exception
                     MsgBox(" cannot copy from: " & DR & "\" & fn & " to: " & UPROF & "\" & fn)
 
-                    ' Rethrows so the outer handler stops the whole copy at the first failed file.
+                    ' Raises a new error so the outer handler stops the whole copy at the first failed file.
                     Err.Raise(9999, "", "")
 
                 End Try
