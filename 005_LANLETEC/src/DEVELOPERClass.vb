@@ -128,7 +128,7 @@ Public Class DEVELOPERClass
             S = A(0)
             For I = 1 To aantalkol - 1
 
-                S = S & ChrW(9) & A(I)
+                S = S & ControlChars.Tab & A(I)
 
             Next I
 
@@ -215,7 +215,7 @@ Public Class DEVELOPERClass
                 S = A(0)
                 For I = 1 To aantalkol - 1
 
-                    S = S & ChrW(9) & A(I)
+                    S = S & ControlChars.Tab & A(I)
 
                 Next I
 
@@ -244,7 +244,7 @@ Public Class DEVELOPERClass
             If S = "" Then
                 S = X
             Else
-                S = S & ChrW(9) & X
+                S = S & ControlChars.Tab & X
             End If
         Next
         SO = S & ControlChars.Lf
@@ -264,7 +264,7 @@ Public Class DEVELOPERClass
                     S = X
 
                 Else
-                    S = S & ChrW(9) & X
+                    S = S & ControlChars.Tab & X
                 End If
 
             Next Y
@@ -454,7 +454,7 @@ Public Class DEVELOPERClass
             If S = "" Then
                 S = X
             Else
-                S = S & ChrW(9) & X
+                S = S & ControlChars.Tab & X
             End If
         Next
         SO = S & ControlChars.Lf
@@ -473,7 +473,7 @@ Public Class DEVELOPERClass
                     S = X
 
                 Else
-                    S = S & ChrW(9) & X
+                    S = S & ControlChars.Tab & X
                 End If
 
             Next Y

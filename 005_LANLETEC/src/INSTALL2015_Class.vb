@@ -263,7 +263,7 @@ Public Class INSTALL2015_Class
         ' With three staged files this writes FILE0 to FILE2 and queues %FILE0%= to %FILE2%=.
         For Each SUB1 In My.Computer.FileSystem.GetFiles(FSource)
             SUB2 = My.Computer.FileSystem.GetName(SUB1)
-            file2.WriteLine("FILE" & jj & "=" & Chr(34) & SUB2 & Chr(34))
+            file2.WriteLine("FILE" & jj & "=" & ControlChars.Quote & SUB2 & ControlChars.Quote)
             RES.Add("%FILE" & jj & "%=")
             jj = jj + 1
         Next SUB1
