@@ -18,7 +18,7 @@ Public Class DT_CALC_RIJLAB_SEL_Class
     End Sub
     Private Sub butCATEGORIE_Click(sender As Object, e As EventArgs) Handles butCATEGORIE.Click
         Dim sel As New FENVONEX.SELECTClass
-        Dim t As String = sel.Go("|Selecteer categorieen|Selecteer ALLE data", "Maak een keuze", False)
+        sel.Go("|Selecteer categorieen|Selecteer ALLE data", "Maak een keuze", False)
         Select Case sel.Go_SelectedIndex
             Case 0 : RIJLABELS.SetAttribute("CATEGORIE", "T")
             Case 1 : RIJLABELS.SetAttribute("CATEGORIE", "F")
@@ -31,7 +31,7 @@ Public Class DT_CALC_RIJLAB_SEL_Class
 
     Public Sub VELDEN_click(sender As Object, e As EventArgs)
         Dim sel As New FENVONEX.SELECTClass
-        Dim S, T As String, X As Button = New Button
+        Dim S, T As String
         Dim but As Button = CType(sender, Button)
         T = CType(but.Tag, Xml.XmlElement).GetAttribute("S")
         If T = "T" Then
@@ -192,7 +192,6 @@ Public Class DT_CALC_RIJLAB_SEL_Class
     End Sub
 
     Private Sub butLEEFTIJD_Click(sender As Object, e As EventArgs) Handles butLEEFTIJD.Click
-        Dim TXT As String = RIJLABEL.GetAttribute("NUMCAT")
         Dim NUMCATS As SortedList = FENVONEX.G.U.NUMCATS
         GENNUMCAT("0TOT11;11TOT20;20TOT30;30TOT65;65TOT110", NUMCATS)
     End Sub

@@ -727,7 +727,7 @@ Public Class DT_Class
         ' This handler serves both row-label and column buttons, so PARENT is RIJLABELS or
         ' KOLOMMEN. Moving a row label changes the order of the key parts, so CTREE is rebuilt
         ' below.
-        Dim GOR As String = SELECT_CD.Go("|verwijder label|verplaats naar boven|verplaats naar beneden", "wat wilt u doen?", False)
+        SELECT_CD.Go("|verwijder label|verplaats naar boven|verplaats naar beneden", "wat wilt u doen?", False)
         Select Case SELECT_CD.Go_SelectedIndex
             Case 0
                 PARENT.RemoveChild(LBL)
@@ -855,7 +855,7 @@ Public Class DT_Class
         ' The grid column minus the number of row labels gives the position in KOLOMMEN. Only STAT
         ' changes, so CTREE need not be rebuilt.
         Dim E As XmlElement = KOLOMMEN.ChildNodes(KOL - RIJLABELS.ChildNodes.Count)
-        Dim GOR As String = SELECT_CD.Go("|Aantal|Gemiddelde waarde|Maximum waarde|Minimum waarde|Standaard deviatie", "wat wilt u berekenen?", False)
+        SELECT_CD.Go("|Aantal|Gemiddelde waarde|Maximum waarde|Minimum waarde|Standaard deviatie", "wat wilt u berekenen?", False)
         Select Case SELECT_CD.Go_SelectedIndex
             Case 0
                 E.SetAttribute("STAT", "TEL")

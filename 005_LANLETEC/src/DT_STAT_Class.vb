@@ -80,7 +80,7 @@ Public Class DT_STAT_Class
                 VGT = Math.Sqrt(WGT / (TE - 1))
                 VGT = Math.Round(VGT, 2)
                 T = CStr(VGT)
-                Return VGT
+                Return T
         End Select
 
         Return "?"
