@@ -29,7 +29,7 @@ Public Class DT_CALC_RIJLAB_SEL_Class
         Close()
     End Sub
 
-    Public Sub VELDEN_click(sender As Object, e As EventArgs)
+    Public Sub CAT_click(sender As Object, e As EventArgs)
         Dim sel As New FENVONEX.SELECTClass
         Dim S, T As String
         Dim but As Button = CType(sender, Button)
@@ -74,7 +74,7 @@ Public Class DT_CALC_RIJLAB_SEL_Class
                 X.BackColor = Color.Bisque
 
                 pan.Controls.Add(X)
-                AddHandler X.Click, AddressOf VELDEN_click
+                AddHandler X.Click, AddressOf CAT_click
             End If
 
         Next
@@ -102,7 +102,7 @@ Public Class DT_CALC_RIJLAB_SEL_Class
             End If
 
             pan.Controls.Add(X)
-            AddHandler X.Click, AddressOf VELDEN_click
+            AddHandler X.Click, AddressOf CAT_click
 
         Next
 
@@ -153,7 +153,7 @@ Public Class DT_CALC_RIJLAB_SEL_Class
             X.BackColor = Color.Bisque
 
             pan.Controls.Add(X)
-            AddHandler X.Click, AddressOf VELDEN_click
+            AddHandler X.Click, AddressOf CAT_click
 
         Next
 

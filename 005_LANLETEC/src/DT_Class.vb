@@ -908,7 +908,7 @@ Public Class DT_Class
         Dim K As XmlElement
         Dim B As Boolean
         Dim KolCount, RijLabelCount As Integer
-        Dim CatSelect As New Collection
+        Dim KolStat As New Collection
 
         KolCount = KOLOMMEN.ChildNodes.Count
         RijLabelCount = RIJLABELS.ChildNodes.Count
@@ -923,11 +923,11 @@ Public Class DT_Class
             B = False
         End If
 
-        ' CatSelect is a VB Collection, which is 1-based, hence the "+ 1" wherever it is read
+        ' KolStat is a VB Collection, which is 1-based, hence the "+ 1" wherever it is read
         ' below.
         For KoloomNummer = 1 To KolCount
             LB2 = KOLOMMEN.ChildNodes(KoloomNummer - 1)
-            CatSelect.Add(LB2.GetAttribute("STAT"))
+            KolStat.Add(LB2.GetAttribute("STAT"))
         Next
         ' X counts the grid rows needed: one per LB1 in group mode, one per LB2 (data record)
         ' otherwise.
@@ -965,7 +965,7 @@ Public Class DT_Class
             LB2 = KOLOMMEN.ChildNodes(KoloomNummer)
             If B Then
 
-                G.MAIN.DT_WORK.Columns(KoloomNummer + RijLabelCount).HeaderCell.Value = LB2.GetAttribute("K") & ":" & G.DT_STAT.Label(CatSelect(KoloomNummer + 1))
+                G.MAIN.DT_WORK.Columns(KoloomNummer + RijLabelCount).HeaderCell.Value = LB2.GetAttribute("K") & ":" & G.DT_STAT.Label(KolStat(KoloomNummer + 1))
             Else
                 G.MAIN.DT_WORK.Columns(KoloomNummer + RijLabelCount).HeaderCell.Value = LB2.GetAttribute("K")
             End If
@@ -986,7 +986,7 @@ Public Class DT_Class
                     G.MAIN.DT_WORK.Item(CX, R).Value = WAARDEN(CX)
                 Next
                 For KoloomNummer = 0 To KolCount - 1
-                    G.MAIN.DT_WORK.Item(KoloomNummer + RijLabelCount, R).Value = G.DT_STAT.Stat(CatSelect(KoloomNummer + 1), "K" & KoloomNummer + 1, LB1)
+                    G.MAIN.DT_WORK.Item(KoloomNummer + RijLabelCount, R).Value = G.DT_STAT.Stat(KolStat(KoloomNummer + 1), "K" & KoloomNummer + 1, LB1)
                 Next
 
             Else
