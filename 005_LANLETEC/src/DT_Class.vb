@@ -831,7 +831,7 @@ Public Class DT_Class
             End If
 
             F.pan.Controls.Add(Bv)
-            AddHandler Bv.Click, AddressOf F.VELDEN_click
+            AddHandler Bv.Click, AddressOf F.CAT_click
         Next
         F.ShowDialog()
         Select Case F.RSTATUS
