@@ -900,7 +900,7 @@ Public Class DT_Class
     Sub PutCTREEinTABEL()
         Dim R As Integer
         Dim X As Integer
-        Dim KoloomNummer As Integer
+        Dim KolomNummer As Integer
         Dim WKOLNAAM As String
         Dim LB1 As XmlElement
         Dim LB2 As XmlElement
@@ -925,8 +925,8 @@ Public Class DT_Class
 
         ' KolStat is a VB Collection, which is 1-based, hence the "+ 1" wherever it is read
         ' below.
-        For KoloomNummer = 1 To KolCount
-            LB2 = KOLOMMEN.ChildNodes(KoloomNummer - 1)
+        For KolomNummer = 1 To KolCount
+            LB2 = KOLOMMEN.ChildNodes(KolomNummer - 1)
             KolStat.Add(LB2.GetAttribute("STAT"))
         Next
         ' X counts the grid rows needed: one per LB1 in group mode, one per LB2 (data record)
@@ -961,15 +961,15 @@ Public Class DT_Class
         G.MAIN.DT_WORK.EnableHeadersVisualStyles = False
         ' R is incremented before each use, so the first data row is row 0.
         R = -1
-        For KoloomNummer = 0 To KolCount - 1
-            LB2 = KOLOMMEN.ChildNodes(KoloomNummer)
+        For KolomNummer = 0 To KolCount - 1
+            LB2 = KOLOMMEN.ChildNodes(KolomNummer)
             If B Then
 
-                G.MAIN.DT_WORK.Columns(KoloomNummer + RijLabelCount).HeaderCell.Value = LB2.GetAttribute("K") & ":" & G.DT_STAT.Label(KolStat(KoloomNummer + 1))
+                G.MAIN.DT_WORK.Columns(KolomNummer + RijLabelCount).HeaderCell.Value = LB2.GetAttribute("K") & ":" & G.DT_STAT.Label(KolStat(KolomNummer + 1))
             Else
-                G.MAIN.DT_WORK.Columns(KoloomNummer + RijLabelCount).HeaderCell.Value = LB2.GetAttribute("K")
+                G.MAIN.DT_WORK.Columns(KolomNummer + RijLabelCount).HeaderCell.Value = LB2.GetAttribute("K")
             End If
-            G.MAIN.DT_WORK.Columns(KoloomNummer + RijLabelCount).HeaderCell.Style.BackColor = G.COL_KOLOMMEN
+            G.MAIN.DT_WORK.Columns(KolomNummer + RijLabelCount).HeaderCell.Style.BackColor = G.COL_KOLOMMEN
 
         Next
 
@@ -985,8 +985,8 @@ Public Class DT_Class
                 For CX As Integer = 0 To WAARDEN.Count - 1
                     G.MAIN.DT_WORK.Item(CX, R).Value = WAARDEN(CX)
                 Next
-                For KoloomNummer = 0 To KolCount - 1
-                    G.MAIN.DT_WORK.Item(KoloomNummer + RijLabelCount, R).Value = G.DT_STAT.Stat(KolStat(KoloomNummer + 1), "K" & KoloomNummer + 1, LB1)
+                For KolomNummer = 0 To KolCount - 1
+                    G.MAIN.DT_WORK.Item(KolomNummer + RijLabelCount, R).Value = G.DT_STAT.Stat(KolStat(KolomNummer + 1), "K" & KolomNummer + 1, LB1)
                 Next
 
             Else
@@ -998,10 +998,10 @@ Public Class DT_Class
                     Next
 
                     X = 0
-                    For KoloomNummer = 0 To KolCount - 1
+                    For KolomNummer = 0 To KolCount - 1
                         X = X + 1
                         WKOLNAAM = LB2.GetAttribute("K" & X)
-                        G.MAIN.DT_WORK.Item(KoloomNummer + RijLabelCount, R).Value = WKOLNAAM
+                        G.MAIN.DT_WORK.Item(KolomNummer + RijLabelCount, R).Value = WKOLNAAM
                     Next
                 Next
             End If
