@@ -678,7 +678,6 @@ Public Class DT_Class
         Dim VELD As XmlElement = B.Tag
         Dim SELECT_CD As New FENVONEX.SELECTClass
         Dim GOR As String = SELECT_CD.Go(";Dit veld gebruiken als Rijlabel;Dit veld toevoegen als Kolom", "Selecteer (om een kolom te verwijderen klikt u op de kolom onderaan)", False)
-        Dim BTN As New Button
         Dim Eb As XmlElement
         If GOR.Contains("Rijlabel") Then
             ' rijlabel toevoegen
