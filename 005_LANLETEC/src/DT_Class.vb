@@ -678,7 +678,6 @@ Public Class DT_Class
         Dim VELD As XmlElement = B.Tag
         Dim SELECT_CD As New FENVONEX.SELECTClass
         Dim GOR As String = SELECT_CD.Go(";Dit veld gebruiken als Rijlabel;Dit veld toevoegen als Kolom", "Selecteer (om een kolom te verwijderen klikt u op de kolom onderaan)", False)
-        Dim BTN As New Button
         Dim Eb As XmlElement
         If GOR.Contains("Rijlabel") Then
             ' rijlabel toevoegen
@@ -727,7 +726,7 @@ Public Class DT_Class
         ' This handler serves both row-label and column buttons, so PARENT is RIJLABELS or
         ' KOLOMMEN. Moving a row label changes the order of the key parts, so CTREE is rebuilt
         ' below.
-        Dim GOR As String = SELECT_CD.Go("|verwijder label|verplaats naar boven|verplaats naar beneden", "wat wilt u doen?", False)
+        SELECT_CD.Go("|verwijder label|verplaats naar boven|verplaats naar beneden", "wat wilt u doen?", False)
         Select Case SELECT_CD.Go_SelectedIndex
             Case 0
                 PARENT.RemoveChild(LBL)
@@ -831,7 +830,7 @@ Public Class DT_Class
             End If
 
             F.pan.Controls.Add(Bv)
-            AddHandler Bv.Click, AddressOf F.VELDEN_click
+            AddHandler Bv.Click, AddressOf F.CAT_click
         Next
         F.ShowDialog()
         Select Case F.RSTATUS
@@ -855,7 +854,7 @@ Public Class DT_Class
         ' The grid column minus the number of row labels gives the position in KOLOMMEN. Only STAT
         ' changes, so CTREE need not be rebuilt.
         Dim E As XmlElement = KOLOMMEN.ChildNodes(KOL - RIJLABELS.ChildNodes.Count)
-        Dim GOR As String = SELECT_CD.Go("|Aantal|Gemiddelde waarde|Maximum waarde|Minimum waarde|Standaard deviatie", "wat wilt u berekenen?", False)
+        SELECT_CD.Go("|Aantal|Gemiddelde waarde|Maximum waarde|Minimum waarde|Standaard deviatie", "wat wilt u berekenen?", False)
         Select Case SELECT_CD.Go_SelectedIndex
             Case 0
                 E.SetAttribute("STAT", "TEL")
@@ -900,7 +899,7 @@ Public Class DT_Class
     Sub PutCTREEinTABEL()
         Dim R As Integer
         Dim X As Integer
-        Dim KoloomNummer As Integer
+        Dim KolomNummer As Integer
         Dim WKOLNAAM As String
         Dim LB1 As XmlElement
         Dim LB2 As XmlElement
@@ -908,7 +907,7 @@ Public Class DT_Class
         Dim K As XmlElement
         Dim B As Boolean
         Dim KolCount, RijLabelCount As Integer
-        Dim CatSelect As New Collection
+        Dim KolStat As New Collection
 
         KolCount = KOLOMMEN.ChildNodes.Count
         RijLabelCount = RIJLABELS.ChildNodes.Count
@@ -923,11 +922,11 @@ Public Class DT_Class
             B = False
         End If
 
-        ' CatSelect is a VB Collection, which is 1-based, hence the "+ 1" wherever it is read
+        ' KolStat is a VB Collection, which is 1-based, hence the "+ 1" wherever it is read
         ' below.
-        For KoloomNummer = 1 To KolCount
-            LB2 = KOLOMMEN.ChildNodes(KoloomNummer - 1)
-            CatSelect.Add(LB2.GetAttribute("STAT"))
+        For KolomNummer = 1 To KolCount
+            LB2 = KOLOMMEN.ChildNodes(KolomNummer - 1)
+            KolStat.Add(LB2.GetAttribute("STAT"))
         Next
         ' X counts the grid rows needed: one per LB1 in group mode, one per LB2 (data record)
         ' otherwise.
@@ -961,15 +960,15 @@ Public Class DT_Class
         G.MAIN.DT_WORK.EnableHeadersVisualStyles = False
         ' R is incremented before each use, so the first data row is row 0.
         R = -1
-        For KoloomNummer = 0 To KolCount - 1
-            LB2 = KOLOMMEN.ChildNodes(KoloomNummer)
+        For KolomNummer = 0 To KolCount - 1
+            LB2 = KOLOMMEN.ChildNodes(KolomNummer)
             If B Then
 
-                G.MAIN.DT_WORK.Columns(KoloomNummer + RijLabelCount).HeaderCell.Value = LB2.GetAttribute("K") & ":" & G.DT_STAT.Label(CatSelect(KoloomNummer + 1))
+                G.MAIN.DT_WORK.Columns(KolomNummer + RijLabelCount).HeaderCell.Value = LB2.GetAttribute("K") & ":" & G.DT_STAT.Label(KolStat(KolomNummer + 1))
             Else
-                G.MAIN.DT_WORK.Columns(KoloomNummer + RijLabelCount).HeaderCell.Value = LB2.GetAttribute("K")
+                G.MAIN.DT_WORK.Columns(KolomNummer + RijLabelCount).HeaderCell.Value = LB2.GetAttribute("K")
             End If
-            G.MAIN.DT_WORK.Columns(KoloomNummer + RijLabelCount).HeaderCell.Style.BackColor = G.COL_KOLOMMEN
+            G.MAIN.DT_WORK.Columns(KolomNummer + RijLabelCount).HeaderCell.Style.BackColor = G.COL_KOLOMMEN
 
         Next
 
@@ -985,8 +984,8 @@ Public Class DT_Class
                 For CX As Integer = 0 To WAARDEN.Count - 1
                     G.MAIN.DT_WORK.Item(CX, R).Value = WAARDEN(CX)
                 Next
-                For KoloomNummer = 0 To KolCount - 1
-                    G.MAIN.DT_WORK.Item(KoloomNummer + RijLabelCount, R).Value = G.DT_STAT.Stat(CatSelect(KoloomNummer + 1), "K" & KoloomNummer + 1, LB1)
+                For KolomNummer = 0 To KolCount - 1
+                    G.MAIN.DT_WORK.Item(KolomNummer + RijLabelCount, R).Value = G.DT_STAT.Stat(KolStat(KolomNummer + 1), "K" & KolomNummer + 1, LB1)
                 Next
 
             Else
@@ -998,10 +997,10 @@ Public Class DT_Class
                     Next
 
                     X = 0
-                    For KoloomNummer = 0 To KolCount - 1
+                    For KolomNummer = 0 To KolCount - 1
                         X = X + 1
                         WKOLNAAM = LB2.GetAttribute("K" & X)
-                        G.MAIN.DT_WORK.Item(KoloomNummer + RijLabelCount, R).Value = WKOLNAAM
+                        G.MAIN.DT_WORK.Item(KolomNummer + RijLabelCount, R).Value = WKOLNAAM
                     Next
                 Next
             End If
