@@ -107,8 +107,8 @@ namespace CUTSK
             G.E.GetSheet(X, G.U.GetI("LIJSTEN_SHEET", false));
             CU_SD S1;
             SortedList<int, String> A1 = new SortedList<int, string>();
-            // Adding to SortedList throws if both settings give the same column number, so that
-            // stops the reload here.
+            // Adding to SortedList would throw if both settings give the same column number, so
+            // the reload stops here first.
             if (G.U.GetI("LIJSTEN_TOKENCOL", false) == G.U.GetI("LIJSTEN_EMAILCOL", false))
             {
                 G.U.ShowAlert("Token kolom en Email kolom hebben hetzelfde nummer");
@@ -121,8 +121,7 @@ namespace CUTSK
         }
         /// <summary>
         /// Opens a RemoteControl session, exports the short and then the long responses, and
-        /// releases the key. An early return after the session key is issued leaves that session
-        /// open.
+        /// releases the key.
         /// </summary>
         private Boolean GETRESPONSES_JSON()
         {
@@ -221,8 +220,8 @@ namespace CUTSK
             String AA;
             String FN = G.P.GetFULLNAMEinENQ("RDBTOTAL.XML");
             CU_SD SDOLD = new CU_SD();
-            // Loading and then clearing keeps the file binding and columns but drops the old rows,
-            // so every row is rebuilt from scratch.
+            // Loading with ForceEmpty binds the file without reading it, and CLEAR leaves no rows
+            // or columns, so every row is rebuilt from scratch.
             SD.LOAD(FN, true, "");
             Boolean OLDPRESENT = false;
             SD.CLEAR();

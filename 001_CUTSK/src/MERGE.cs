@@ -148,7 +148,7 @@ namespace CUTSK
                     I++;
                     if (!LOCAL.SELECTROW(I)) break;
                     KEYVALUE = LOCAL.D(KEY);
-                    // The second argument is assumed to create the keyed row when it is absent, so
+                    // With true, an absent key gets a new row holding it in the TOKEN column, so
                     // surveys can add new keys.
                     TOTAL.SELECTKEYEDROW(KEYVALUE, true);
                     foreach (String KEYLOCAL in LOCAL.V)
