@@ -105,7 +105,6 @@ namespace CUTSK
             String Y = G.U.GetMAP(X, MAP.TMP);
             G.U.CopyFile(S, Y);
             G.E.GetSheet(X, G.U.GetI("LIJSTEN_SHEET", false));
-            CU_SD S1;
             SortedList<int, String> A1 = new SortedList<int, string>();
             // Adding to SortedList would throw if both settings give the same column number, so
             // the reload stops here first.
@@ -116,7 +115,7 @@ namespace CUTSK
             }
             A1.Add(G.U.GetI("LIJSTEN_TOKENCOL", false), "TOKEN");
             A1.Add(G.U.GetI("LIJSTEN_EMAILCOL", false), "EMAIL");
-            S1 = G.E.GetIKDICfromsheet(A1);
+            G.E.GetIKDICfromsheet(A1);
             G.U.ShowAlert("EXCEL data bijgewerkt");
         }
         /// <summary>
@@ -149,8 +148,7 @@ namespace CUTSK
             JSONobj JSON = FENVONEX.G.JSON.Parse(RESP);
             // Throws if the reply has no "result" entry, for example on an error shape other than
             // the invalid-password text or the client's own ERROR texts (server not reachable).
-            JSONobj J = JSON.DIC["result"];
-            String sessionid = J.S;
+            String sessionid = JSON.DIC["result"].S;
             String ERROR = "";
             if (GETRESPONSES_JSON1(sessionid, "short"))
             {
@@ -190,11 +188,9 @@ namespace CUTSK
             }
             String RESP64;
             JSONobj JSON = FENVONEX.G.JSON.Parse(RESP);
-            JSONobj J;
             try
             {
-                J = JSON.DIC["result"];
-                RESP64 = J.S;
+                RESP64 = JSON.DIC["result"].S;
             }
             catch { return false; }
             // Escaped slashes are removed before decoding, because a JSON "\/" inside base64 would
@@ -256,8 +252,7 @@ namespace CUTSK
                 String TOK = TABEL.D("TOKEN");
                 if (AA.Contains("@"))
                 {
-                    Boolean RESP = AddData(AA, TOK, OLDPRESENT, SDOLD);
-                    if (!RESP)
+                    if (!AddData(AA, TOK, OLDPRESENT, SDOLD))
                     {
                         G.U.ShowAlert("kan data niet ophalen");
                         G.U.PopLocal();
@@ -365,7 +360,6 @@ namespace CUTSK
             SD.D("LSDBUPDATE", G.U.GetNOW());
             for (Int32 I = 0; I < HDR.Count; I++)
             {
-                A = HDR[I];
                 SD.D(HDR[I], LDR[I]);
             }
             return true;

@@ -24,7 +24,6 @@ namespace CUTSK
             String C = "";
             String S, S1, S2;
             SEL A1 = new SEL();
-            CU_SD SD = new CU_SD();
             S2 = G.P.CURRENTENQDIRPREAMBLE;
             List<String> LD = G.U.GetDirectories(G.ROOTDIR + "\\ENQUETES", false);
             S = "";
@@ -98,8 +97,7 @@ namespace CUTSK
             }
             FAST_RELOAD.F.ReLoadALL();
             String MAPPEN = G.U.GetT("MERGEENQUETES", true);
-            List<String> MAPPENL = new List<string>();
-            MAPPENL = G.S.ConvertBarStringtoList(MAPPEN);
+            List<String> MAPPENL = G.S.ConvertBarStringtoList(MAPPEN);
             DoMerge(MAPPENL);
             G.U.ShowAlert("Gedaan");
         }
@@ -153,9 +151,8 @@ namespace CUTSK
                     TOTAL.SELECTKEYEDROW(KEYVALUE, true);
                     foreach (String KEYLOCAL in LOCAL.V)
                     {
-                        RESPTOT = LOCAL.D(KEYLOCAL);
                         LABELO = "(" + LABEL + ")" + KEYLOCAL;
-                        TOTAL.D(LABELO, RESPTOT);
+                        TOTAL.D(LABELO, LOCAL.D(KEYLOCAL));
                     }
                 }
             }
