@@ -149,25 +149,25 @@ namespace CUTSK
             // Throws if the reply has no "result" entry, for example on an error shape other than
             // the invalid-password text or the client's own ERROR texts (server not reachable).
             String sessionid = JSON.DIC["result"].S;
-            String ERROR = "";
+            String STATUS = "";
             if (GETRESPONSES_JSON1(sessionid, "short"))
             {
-                ERROR = "responses loaded";
+                STATUS = "responses loaded";
                 if (!GETRESPONSES_JSON1(sessionid, "long"))
                 {
-                    ERROR = "long data not loaded";
-                    G.U.ShowAlert(ERROR);
+                    STATUS = "long data not loaded";
+                    G.U.ShowAlert(STATUS);
                 }
             }
             else
             {
-                ERROR = "short data not loaded";
+                STATUS = "short data not loaded";
             }
             // The session is released whether the exports worked or not.
             Q = "{\"method\":\"release_session_key\",\"params\":[\"sessionid\"],\"id\":1}";
             Q = Q.Replace("sessionid", sessionid);
             RESP = G.JSON.SEND_COMMAND(Q);
-            return ERROR == "responses loaded";
+            return STATUS == "responses loaded";
         }
         /// <summary>
         /// mode is "short" or "long". Each export is written twice, as RESPONSDATA_&lt;mode&gt;.TXT
