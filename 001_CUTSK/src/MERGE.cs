@@ -3,9 +3,7 @@ using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Windows.Forms;
-using FENVONEX;
 using CU;
-using G = CU.G;
 using MAP = CU.UtilityClass.MAP;
 
 namespace CUTSK
