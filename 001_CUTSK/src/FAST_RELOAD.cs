@@ -105,10 +105,9 @@ namespace CUTSK
             String Y = G.U.GetMAP(X, MAP.TMP);
             G.U.CopyFile(S, Y);
             G.E.GetSheet(X, G.U.GetI("LIJSTEN_SHEET", false));
-            CU_SD S1;
             SortedList<int, String> A1 = new SortedList<int, string>();
-            // Adding to SortedList throws if both settings give the same column number, so that
-            // stops the reload here.
+            // Adding to SortedList would throw if both settings give the same column number, so
+            // the reload stops here first.
             if (G.U.GetI("LIJSTEN_TOKENCOL", false) == G.U.GetI("LIJSTEN_EMAILCOL", false))
             {
                 G.U.ShowAlert("Token kolom en Email kolom hebben hetzelfde nummer");
@@ -116,13 +115,12 @@ namespace CUTSK
             }
             A1.Add(G.U.GetI("LIJSTEN_TOKENCOL", false), "TOKEN");
             A1.Add(G.U.GetI("LIJSTEN_EMAILCOL", false), "EMAIL");
-            S1 = G.E.GetIKDICfromsheet(A1);
+            G.E.GetIKDICfromsheet(A1);
             G.U.ShowAlert("EXCEL data bijgewerkt");
         }
         /// <summary>
         /// Opens a RemoteControl session, exports the short and then the long responses, and
-        /// releases the key. An early return after the session key is issued leaves that session
-        /// open.
+        /// releases the key.
         /// </summary>
         private Boolean GETRESPONSES_JSON()
         {
@@ -150,27 +148,26 @@ namespace CUTSK
             JSONobj JSON = FENVONEX.G.JSON.Parse(RESP);
             // Throws if the reply has no "result" entry, for example on an error shape other than
             // the invalid-password text or the client's own ERROR texts (server not reachable).
-            JSONobj J = JSON.DIC["result"];
-            String sessionid = J.S;
-            String ERROR = "";
+            String sessionid = JSON.DIC["result"].S;
+            String STATUS = "";
             if (GETRESPONSES_JSON1(sessionid, "short"))
             {
-                ERROR = "responses loaded";
+                STATUS = "responses loaded";
                 if (!GETRESPONSES_JSON1(sessionid, "long"))
                 {
-                    ERROR = "long data not loaded";
-                    G.U.ShowAlert(ERROR);
+                    STATUS = "long data not loaded";
+                    G.U.ShowAlert(STATUS);
                 }
             }
             else
             {
-                ERROR = "short data not loaded";
+                STATUS = "short data not loaded";
             }
             // The session is released whether the exports worked or not.
             Q = "{\"method\":\"release_session_key\",\"params\":[\"sessionid\"],\"id\":1}";
             Q = Q.Replace("sessionid", sessionid);
             RESP = G.JSON.SEND_COMMAND(Q);
-            return ERROR == "responses loaded";
+            return STATUS == "responses loaded";
         }
         /// <summary>
         /// mode is "short" or "long". Each export is written twice, as RESPONSDATA_&lt;mode&gt;.TXT
@@ -191,11 +188,9 @@ namespace CUTSK
             }
             String RESP64;
             JSONobj JSON = FENVONEX.G.JSON.Parse(RESP);
-            JSONobj J;
             try
             {
-                J = JSON.DIC["result"];
-                RESP64 = J.S;
+                RESP64 = JSON.DIC["result"].S;
             }
             catch { return false; }
             // Escaped slashes are removed before decoding, because a JSON "\/" inside base64 would
@@ -221,8 +216,8 @@ namespace CUTSK
             String AA;
             String FN = G.P.GetFULLNAMEinENQ("RDBTOTAL.XML");
             CU_SD SDOLD = new CU_SD();
-            // Loading and then clearing keeps the file binding and columns but drops the old rows,
-            // so every row is rebuilt from scratch.
+            // Loading with ForceEmpty binds the file without reading it, and CLEAR leaves no rows
+            // or columns, so every row is rebuilt from scratch.
             SD.LOAD(FN, true, "");
             Boolean OLDPRESENT = false;
             SD.CLEAR();
@@ -257,8 +252,7 @@ namespace CUTSK
                 String TOK = TABEL.D("TOKEN");
                 if (AA.Contains("@"))
                 {
-                    Boolean RESP = AddData(AA, TOK, OLDPRESENT, SDOLD);
-                    if (!RESP)
+                    if (!AddData(AA, TOK, OLDPRESENT, SDOLD))
                     {
                         G.U.ShowAlert("kan data niet ophalen");
                         G.U.PopLocal();
@@ -366,7 +360,6 @@ namespace CUTSK
             SD.D("LSDBUPDATE", G.U.GetNOW());
             for (Int32 I = 0; I < HDR.Count; I++)
             {
-                A = HDR[I];
                 SD.D(HDR[I], LDR[I]);
             }
             return true;

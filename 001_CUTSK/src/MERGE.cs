@@ -3,9 +3,7 @@ using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Windows.Forms;
-using FENVONEX;
 using CU;
-using G = CU.G;
 using MAP = CU.UtilityClass.MAP;
 
 namespace CUTSK
@@ -24,7 +22,6 @@ namespace CUTSK
             String C = "";
             String S, S1, S2;
             SEL A1 = new SEL();
-            CU_SD SD = new CU_SD();
             S2 = G.P.CURRENTENQDIRPREAMBLE;
             List<String> LD = G.U.GetDirectories(G.ROOTDIR + "\\ENQUETES", false);
             S = "";
@@ -98,8 +95,7 @@ namespace CUTSK
             }
             FAST_RELOAD.F.ReLoadALL();
             String MAPPEN = G.U.GetT("MERGEENQUETES", true);
-            List<String> MAPPENL = new List<string>();
-            MAPPENL = G.S.ConvertBarStringtoList(MAPPEN);
+            List<String> MAPPENL = G.S.ConvertBarStringtoList(MAPPEN);
             DoMerge(MAPPENL);
             G.U.ShowAlert("Gedaan");
         }
@@ -148,14 +144,13 @@ namespace CUTSK
                     I++;
                     if (!LOCAL.SELECTROW(I)) break;
                     KEYVALUE = LOCAL.D(KEY);
-                    // The second argument is assumed to create the keyed row when it is absent, so
+                    // With true, an absent key gets a new row holding it in the TOKEN column, so
                     // surveys can add new keys.
                     TOTAL.SELECTKEYEDROW(KEYVALUE, true);
                     foreach (String KEYLOCAL in LOCAL.V)
                     {
-                        RESPTOT = LOCAL.D(KEYLOCAL);
                         LABELO = "(" + LABEL + ")" + KEYLOCAL;
-                        TOTAL.D(LABELO, RESPTOT);
+                        TOTAL.D(LABELO, LOCAL.D(KEYLOCAL));
                     }
                 }
             }
