@@ -240,20 +240,20 @@ Public Class BACKUPClass
         JP = FENVONEX.G.JSON.Parse(JSON_GROUPS)
         ' A list is required under "result"; any other shape means the server sent an error text
         ' instead of groups.
-        If Not JP.DIC("result").IKBEN = CU.JSONobj.IKBENE.LA Then
+        If Not JP.DIC("result").IKBEN = CU.JSONobj.IKBENE.AR Then
             U.ShowAlert("error: " & JSON_GROUPS)
             U.LOG_Do("D1 type not AR", True)
             Return False
         End If
 
         For Each JPGROUP As CU.JSONobj In JP.DIC("result").AR
-            If Not JPGROUP.IKBEN = CU.JSONobj.IKBENE.RE Then
+            If Not JPGROUP.IKBEN = CU.JSONobj.IKBENE.DIC Then
                 MsgBox(CInt(JPGROUP.IKBEN) & " is verkeerd")
                 Return False
             End If
             D1 = JPGROUP.DIC("group_name").S
             Dim JPID As CU.JSONobj = JPGROUP.DIC("id")
-            If Not JPID.IKBEN = CU.JSONobj.IKBENE.RE Then
+            If Not JPID.IKBEN = CU.JSONobj.IKBENE.DIC Then
                 MsgBox(CInt(JPID.IKBEN) & " is verkeerd")
                 Return False
             End If
@@ -314,14 +314,14 @@ Public Class BACKUPClass
 
         JSON_GROUPQUESTIONS = JSON_GROUPQUESTIONS.Replace("\""", "")
         JP = FENVONEX.G.JSON.Parse(JSON_GROUPQUESTIONS)
-        If Not JP.DIC("result").IKBEN = CU.JSONobj.IKBENE.LA Then
+        If Not JP.DIC("result").IKBEN = CU.JSONobj.IKBENE.AR Then
             U.LOG_Do("D1 type not AR", True)
             Exit Sub
         End If
 
         For Each JPQUESTION As CU.JSONobj In JP.DIC("result").AR
             ' A wrong element type only shows a message; the loop still reads its title.
-            If Not JPQUESTION.IKBEN = CU.JSONobj.IKBENE.RE Then
+            If Not JPQUESTION.IKBEN = CU.JSONobj.IKBENE.DIC Then
                 MsgBox("verkeerd")
             End If
             D1 = JPQUESTION.DIC("title").S

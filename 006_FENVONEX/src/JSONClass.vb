@@ -222,14 +222,14 @@ Public Class JSONClass
         ParseArrayCNT = 0
         ' Lists are accepted only as object values. A top-level list or a list inside a list is
         ' refused.
-        If PA.IKBEN <> CU.JSONobj.IKBENE.DICL Then
+        If PA.IKBEN <> CU.JSONobj.IKBENE.DIC Then
             MsgBox("vreemde [ fout " & G.P.ENQNAME)
             Return False
         End If
         ' The list is attached to the parent before it is filled, so a failure leaves a partial
         ' list in the tree.
         PA.DIC(KEY) = AR
-        AR.IKBEN = CU.JSONobj.IKBENE.ARRAYL
+        AR.IKBEN = CU.JSONobj.IKBENE.AR
         MODE = PSTATE.START_DIC_VAL
         While INDEX < MAX
             C = JS.Substring(INDEX, 1)
@@ -278,7 +278,7 @@ Public Class JSONClass
 
     Private Function ParseAndAddString(ByVal PA As CU.JSONobj, ByVal VAL As String, Optional ByVal KEY As String = "") As Boolean
         Dim AR As New CU.JSONobj
-        If PA.IKBEN = CU.JSONobj.IKBENE.DICL Then
+        If PA.IKBEN = CU.JSONobj.IKBENE.DIC Then
             ' An empty key is refused. Callers ignore this result, so the value is dropped and
             ' parsing goes on.
             If KEY = "" Then
@@ -289,7 +289,7 @@ Public Class JSONClass
             AR.IKBEN = CU.JSONobj.IKBENE.STRING
             AR.S = VAL
             Return True
-        ElseIf PA.IKBEN = CU.JSONobj.IKBENE.ARRAYL Then
+        ElseIf PA.IKBEN = CU.JSONobj.IKBENE.AR Then
             PA.AR.Add(AR)
             AR.IKBEN = CU.JSONobj.IKBENE.STRING
             AR.S = VAL
@@ -302,7 +302,7 @@ Public Class JSONClass
 
     Private Function ParseAndAddInt(ByVal PA As CU.JSONobj, ByVal VAL As Integer, Optional ByVal KEY As String = "") As Boolean
         Dim AR As New CU.JSONobj
-        If PA.IKBEN = CU.JSONobj.IKBENE.DICL Then
+        If PA.IKBEN = CU.JSONobj.IKBENE.DIC Then
             If KEY = "" Then
                 MsgBox("no key in intadd " & G.P.ENQNAME)
                 Return False
@@ -311,7 +311,7 @@ Public Class JSONClass
             AR.IKBEN = CU.JSONobj.IKBENE.INT
             AR.I = VAL
             Return True
-        ElseIf PA.IKBEN = CU.JSONobj.IKBENE.ARRAYL Then
+        ElseIf PA.IKBEN = CU.JSONobj.IKBENE.AR Then
             PA.AR.Add(AR)
             AR.IKBEN = CU.JSONobj.IKBENE.INT
             AR.I = VAL
@@ -324,7 +324,7 @@ Public Class JSONClass
     End Function
     Private Function ParseAndAddnull(ByVal PA As CU.JSONobj, Optional ByVal KEY As String = "") As Boolean
         Dim AR As New CU.JSONobj
-        If PA.IKBEN = CU.JSONobj.IKBENE.DICL Then
+        If PA.IKBEN = CU.JSONobj.IKBENE.DIC Then
             If KEY = "" Then
                 MsgBox("no key in nulladd " & G.P.ENQNAME)
                 Return False
@@ -332,7 +332,7 @@ Public Class JSONClass
             PA.DIC(KEY) = AR
             AR.IKBEN = CU.JSONobj.IKBENE.NULL
             Return True
-        ElseIf PA.IKBEN = CU.JSONobj.IKBENE.ARRAYL Then
+        ElseIf PA.IKBEN = CU.JSONobj.IKBENE.AR Then
             PA.AR.Add(AR)
             AR.IKBEN = CU.JSONobj.IKBENE.NULL
             Return True
@@ -352,17 +352,17 @@ Public Class JSONClass
         Dim AR As New CU.JSONobj
 
 
-        If PA.IKBEN = CU.JSONobj.IKBENE.DICL Then
+        If PA.IKBEN = CU.JSONobj.IKBENE.DIC Then
             If PAKEY = "" Then
                 MsgBox("no key in JSONadd " & G.P.ENQNAME)
                 Return False
             End If
             ' Attached before its keys are read, so a failure leaves a partial object in the tree.
             PA.DIC(PAKEY) = AR
-            AR.IKBEN = CU.JSONobj.IKBENE.DICL
-        ElseIf PA.IKBEN = CU.JSONobj.IKBENE.ARRAYL Then
+            AR.IKBEN = CU.JSONobj.IKBENE.DIC
+        ElseIf PA.IKBEN = CU.JSONobj.IKBENE.AR Then
             PA.AR.Add(AR)
-            AR.IKBEN = CU.JSONobj.IKBENE.DICL
+            AR.IKBEN = CU.JSONobj.IKBENE.DIC
         Else
             MsgBox("bad PA type JSONadd " & G.P.ENQNAME)
             Return False
@@ -446,7 +446,7 @@ Public Class JSONClass
         MAX = JS.Length
         INDEX = 0
         ' The root goes into a wrapper list so it can be added the same way as a list element.
-        AR.IKBEN = CU.JSONobj.IKBENE.ARRAYL
+        AR.IKBEN = CU.JSONobj.IKBENE.AR
         ' When the opening brace is missing, the wrapper itself comes back marked FOUTJSON.
         If Not ParseGetChar("{") Then
             MsgBox("bad JSON{ " & G.P.ENQNAME)
