@@ -73,21 +73,21 @@ namespace CUTSK
                 G.U.PopLocal();
                 return false;
             }
-            String A = G.U.GetMAP("RDBTOTAL.XML", MAP.ENQ);
+            String A = G.U.GetMAP("RDBTOTAL.XML", MAP.ENQUETEMAP);
             JAVASCRIPTMERGE.RDBTOTAL.LOAD(A, false);
-            A = G.U.GetMAP("RDBENQ.XML", MAP.ENQ);
+            A = G.U.GetMAP("RDBENQ.XML", MAP.ENQUETEMAP);
             JAVASCRIPTMERGE.RDBENQ.LOAD(A, false);
-            String RSP = G.U.GetMAP("RESPONSDATA_short.TXT", MAP.ENQ);
-            String LRSP = G.U.GetMAP("RESPONSDATA_long.TXT", MAP.ENQ);
-            String LAB = G.U.GetMAP("LABELS.txt", MAP.ENQ);
-            String Llab = G.U.GetMAP("LONGLABELS.TXT", MAP.ENQ);
+            String RSP = G.U.GetMAP("RESPONSDATA_short.TXT", MAP.ENQUETEMAP);
+            String LRSP = G.U.GetMAP("RESPONSDATA_long.TXT", MAP.ENQUETEMAP);
+            String LAB = G.U.GetMAP("LABELS.txt", MAP.ENQUETEMAP);
+            String Llab = G.U.GetMAP("LONGLABELS.TXT", MAP.ENQUETEMAP);
             // Builds RDBENQ from the freshly downloaded short and long CSV files plus the label
             // files.
             if (!FENVONEX.G.RESPONSESorTOKEN2DB.GetRDB(RSP, LRSP, LAB, JAVASCRIPTMERGE.RDBENQ, Llab))
             {
                 G.U.ShowAlert(" RDBENQ bestaat niet"); G.U.PopLocal(); return false;
             }
-            A = G.U.GetMAP("SCOR_LOCAL.txt", MAP.ENQ);
+            A = G.U.GetMAP("SCOR_LOCAL.txt", MAP.ENQUETEMAP);
             // A scoring failure only alerts; the job still counts as reloaded.
             if (!JAVASCRIPTMERGE.EVALUATE_SCORING(10000,A)) G.U.ShowAlert("SCORING is NIET OK");
             G.U.PopLocal();
@@ -102,7 +102,7 @@ namespace CUTSK
         {
             String S = G.U.GetT("LIJSTEN_EXCELFILE", false);
             String X = "excelfile.xlsx";
-            String Y = G.U.GetMAP(X, MAP.TMP);
+            String Y = G.U.GetMAP(X, MAP.TEMP);
             G.U.CopyFile(S, Y);
             G.E.GetSheet(X, G.U.GetI("LIJSTEN_SHEET", false));
             CU_SD S1;
@@ -204,10 +204,10 @@ namespace CUTSK
             byte[] BYT = Convert.FromBase64String(RESP64);
             String S = System.Text.Encoding.UTF8.GetString(BYT);
 
-            String FN = G.U.GetMAP("RESPONSDATA_" + mode + ".TXT", MAP.ENQ);
-            G.U.WriteText(FN, S, MAP.ALIAS);
+            String FN = G.U.GetMAP("RESPONSDATA_" + mode + ".TXT", MAP.ENQUETEMAP);
+            G.U.WriteText(FN, S, MAP.IDLE);
             FN = FN.Replace(".TXT", ".csv");
-            G.U.WriteText(FN, S, MAP.ALIAS);
+            G.U.WriteText(FN, S, MAP.IDLE);
             return true;
         }
         /// <summary>
@@ -244,7 +244,7 @@ namespace CUTSK
                 G.U.PopLocal();
                 return false;
             }
-            AA = G.U.GetMAP("USERSEXCEL.xml", MAP.PAR);
+            AA = G.U.GetMAP("USERSEXCEL.xml", MAP.GLOBALPARAMETERS);
             TABEL.LOAD(AA, false, "");
             // Scans rows 1 to 1000, up to the end of the table. Rows without "@" in EMAIL are
             // skipped.
@@ -275,7 +275,7 @@ namespace CUTSK
                 AA += RLS + "=-\n";
             }
             FN = G.P.GetFULLNAMEinENQ("LABELS.txt");
-            G.U.WriteText(FN, AA, MAP.ALIAS);
+            G.U.WriteText(FN, AA, MAP.IDLE);
             SD.SAVE(false);
             G.U.ShowAlert("LifeGuide bijgewerkt");
             G.U.PopLocal();

@@ -49,7 +49,7 @@ namespace CUTSK
                     return;
                 }
                 C = "###MERGE_" + S;
-                G.U.CreateDirectory("\\ENQUETES\\" + C, MAP.ROOT);
+                G.U.CreateDirectory("\\ENQUETES\\" + C, MAP.LSDBrootMAP);
             }
             else C = S;
             G.U.PushLocal(C);
@@ -118,7 +118,7 @@ namespace CUTSK
             Int32 I;
             String LABEL;
             String LABELO;
-            String RESPTOT = G.U.GetMAP("RDBTOTAL.XML", MAP.ENQ);
+            String RESPTOT = G.U.GetMAP("RDBTOTAL.XML", MAP.ENQUETEMAP);
             // Loaded and cleared so the combined table is rebuilt rather than appended to.
             TOTAL.LOAD(RESPTOT, true, "TOKEN");
             TOTAL.CLEAR();
@@ -128,14 +128,14 @@ namespace CUTSK
                 if (M == "") continue;
                 RDBLOCAL = G.ROOTDIR + "\\ENQUETES\\" + M + "\\RDBTOTAL.XML";
                 String KEYPATH = G.ROOTDIR + "\\ENQUETES\\" + M + "\\PARAMETERS\\MERGEKEY";
-                KEY = G.U.GetText(KEYPATH, "", "", false, MAP.ALIAS);
+                KEY = G.U.GetText(KEYPATH, "", "", false, MAP.IDLE);
                 if (KEY == "")
                 {
                     G.U.ShowAlert("KEY is niet ingevuld bij: " + M);
                     return;
                 }
                 String LABELPATH = G.ROOTDIR + "\\ENQUETES\\" + M + "\\PARAMETERS\\MERGELABEL";
-                LABEL = G.U.GetText(LABELPATH, "", "", false, MAP.ALIAS);
+                LABEL = G.U.GetText(LABELPATH, "", "", false, MAP.IDLE);
                 if (LABEL == "")
                 {
                     G.U.ShowAlert("LABEL is niet ingevuld bij: " + M);
@@ -165,7 +165,7 @@ namespace CUTSK
                 AA += KL + "=-\n";
             }
             String FN = G.P.GetFULLNAMEinENQ("LABELS.txt");
-            G.U.WriteText(FN, AA, MAP.ALIAS);
+            G.U.WriteText(FN, AA, MAP.IDLE);
             TOTAL.SAVE(false);
         }
         

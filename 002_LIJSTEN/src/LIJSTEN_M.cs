@@ -99,7 +99,7 @@ namespace LIJSTEN
             string filenaam = G.U.GetT("LIJSTEN_EXCELFILE", false);
             string xlsxfile = "excelfile.xlsx";
 
-            string mapnaam = G.U.GetMAP(xlsxfile, UtilityClass.MAP.ffSETUP);
+            string mapnaam = G.U.GetMAP(xlsxfile, UtilityClass.MAP.TEMP);
             G.U.CopyFile(filenaam, mapnaam);
 
             // Reads from the copy placed in the setup folder under a fixed name, not from the

@@ -51,9 +51,7 @@ namespace CU
             return true;
         }
 
-        public enum MAP {ENQUETEMAP,INTERNALMAP,TEMP,ENQUETEPARAMETERS,GLOBALPARAMETERS,LSDBrootMAP, IDLE,
-            ENQ = ENQUETEMAP, PROGRAMDIR = ENQUETEMAP, ROOT = LSDBrootMAP, TMP = TEMP, ffSETUP = TEMP, SERTIFIKAAT = TEMP, PAR = GLOBALPARAMETERS,
-            ALIAS = IDLE, DATAMAP = IDLE, LSDBMAP = IDLE, STREAMMAP = IDLE }
+        public enum MAP {ENQUETEMAP,INTERNALMAP,TEMP,ENQUETEPARAMETERS,GLOBALPARAMETERS,LSDBrootMAP, IDLE }
         /// <summary>
         /// Resolves FN against the chosen base folder. TEMP and both PARAMETERS bases create their
         /// folder on demand. IDLE returns FN unchanged, and "" means the base could not be

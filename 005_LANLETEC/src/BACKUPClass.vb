@@ -17,7 +17,7 @@ Public Class BACKUPClass
     Sub BACKUPjob()
         CURRENTDATEMAP = G.MYROOTMAP & "\BACKUPS"
         If Not U.DirectoryExists(CURRENTDATEMAP) Then
-            If Not U.CreateDirectory(CURRENTDATEMAP, CU.UtilityClass.MAP.STREAMMAP) Then
+            If Not U.CreateDirectory(CURRENTDATEMAP, CU.UtilityClass.MAP.IDLE) Then
                 MsgBox("kan " & CURRENTDATEMAP & "niet maken")
                 Exit Sub
             End If
@@ -26,7 +26,7 @@ Public Class BACKUPClass
         ' day's files. The parent BACKUPS folder is checked first.
         CURRENTDATEMAP = G.MYROOTMAP & "\BACKUPS\" & Format(Now, "yyyyMMdd")
         If Not U.DirectoryExists(CURRENTDATEMAP) Then
-            If Not U.CreateDirectory(CURRENTDATEMAP, CU.UtilityClass.MAP.STREAMMAP) Then
+            If Not U.CreateDirectory(CURRENTDATEMAP, CU.UtilityClass.MAP.IDLE) Then
                 MsgBox("kan " & CURRENTDATEMAP & "niet maken")
                 Exit Sub
             End If
@@ -38,7 +38,7 @@ Public Class BACKUPClass
         If CURRENTBACKUPMAINNAME = "" Then Exit Sub
         CURRENTBACKUPMAP = CURRENTDATEMAP & "\" & CURRENTBACKUPMAINNAME
         If Not U.DirectoryExists(CURRENTBACKUPMAP) Then
-            If Not U.CreateDirectory(CURRENTBACKUPMAP, CU.UtilityClass.MAP.STREAMMAP) Then
+            If Not U.CreateDirectory(CURRENTBACKUPMAP, CU.UtilityClass.MAP.IDLE) Then
                 MsgBox("kan " & CURRENTBACKUPMAP & "niet maken")
                 Exit Sub
             End If
@@ -55,7 +55,7 @@ Public Class BACKUPClass
             P.ENQSID = SID
             CURRENTBACKUPENQMAP = CURRENTBACKUPMAP & "\" & FENVONEX.G.U.GetandCheckCURRENENQ(SID, ENQUETES(SID), CURRENTBACKUPMAINNAME)
             If Not U.DirectoryExists(CURRENTBACKUPENQMAP) Then
-                If Not U.CreateDirectory(CURRENTBACKUPENQMAP, CU.UtilityClass.MAP.STREAMMAP) Then
+                If Not U.CreateDirectory(CURRENTBACKUPENQMAP, CU.UtilityClass.MAP.IDLE) Then
                     MsgBox("kan " & CURRENTBACKUPENQMAP & "niet maken")
                     Exit For
                 End If

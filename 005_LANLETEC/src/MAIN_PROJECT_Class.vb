@@ -97,7 +97,7 @@ Public Class MAIN_PROJECT_Class
     If FORMM.User.Text = "###LIFEGUIDEON" Then
       DIRDEF = G.ROOTDIR & "\\ENQUETES\\###LIFEGUIDE"
       If Not G.U.DirectoryExists(DIRDEF) Then
-        G.U.CreateDirectory(DIRDEF, CU.UtilityClass.MAP.LSDBMAP)
+        G.U.CreateDirectory(DIRDEF, CU.UtilityClass.MAP.IDLE)
       End If
       Exit Sub
     End If
@@ -324,7 +324,7 @@ Public Class MAIN_PROJECT_Class
           MsgBox(" RDBENQ bestaat niet")
           Return False
         End If
-        Dim SCORFULL As String = G.U.GetMAP("SCOR_LOCAL.txt", CU.UtilityClass.MAP.PROGRAMDIR)
+        Dim SCORFULL As String = G.U.GetMAP("SCOR_LOCAL.txt", CU.UtilityClass.MAP.ENQUETEMAP)
         Dim MM = G.MAIN.TASK_JS.EVALUATE_SCORING(10000, SCORFULL)
 
 

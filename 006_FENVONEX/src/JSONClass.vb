@@ -268,7 +268,7 @@ Public Class JSONClass
                         Return True
                     Else
                         MsgBox("END parse error at : " & ParseArrayCNT & " " & G.P.ENQNAME)
-                        G.U.WriteText("PARSEERROR.txt", FORDUMP, CU.UtilityClass.MAP.SERTIFIKAAT)
+                        G.U.WriteText("PARSEERROR.txt", FORDUMP, CU.UtilityClass.MAP.TEMP)
                         Return False
                     End If
             End Select
@@ -416,7 +416,7 @@ Public Class JSONClass
                         Return True
                     Else
                         MsgBox("END parse error at AR: " & ParseArrayCNT & " " & G.P.ENQNAME)
-                        G.U.WriteText("PARSEERROR.txt", FORDUMP, CU.UtilityClass.MAP.SERTIFIKAAT)
+                        G.U.WriteText("PARSEERROR.txt", FORDUMP, CU.UtilityClass.MAP.TEMP)
                         Dim I As Integer
                         Dim S2 As String
                         I = INDEX
@@ -427,7 +427,7 @@ Public Class JSONClass
                             S2 += JS.Substring(I, 1)
                             I += 1
                         End While
-                        G.U.WriteText("PARSEERRORpart.txt", S2, CU.UtilityClass.MAP.SERTIFIKAAT)
+                        G.U.WriteText("PARSEERRORpart.txt", S2, CU.UtilityClass.MAP.TEMP)
 
 
                         Return False

@@ -129,7 +129,7 @@ Public Class RESPONSESorTOKEN2DBClass
         Dim SELSLIST As String
         ROWCOLSLONG = G.U.ConvertDelimitedCSV(FNLONG)
         SELSLIST = ""
-        If Not FNLONGSELECT = "" Then SELSLIST = CU.G.U.GetText(FNLONGSELECT, "", "", False, CU.UtilityClass.MAP.DATAMAP)
+        If Not FNLONGSELECT = "" Then SELSLIST = CU.G.U.GetText(FNLONGSELECT, "", "", False, CU.UtilityClass.MAP.IDLE)
 
         If Not G.U.CheckDelimited(ROWCOLSSHORT) Then
             MsgBox("er is een fout bij inlezen CSV")

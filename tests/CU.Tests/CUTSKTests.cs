@@ -20,7 +20,7 @@ namespace CU.Tests
         static void USERSEXCEL(params string[] TOKENEMAIL)
         {
             CU_SD SD = new CU_SD();
-            SD.LOAD(G.U.GetMAP("USERSEXCEL.xml", UtilityClass.MAP.PAR), true, "");
+            SD.LOAD(G.U.GetMAP("USERSEXCEL.xml", UtilityClass.MAP.GLOBALPARAMETERS), true, "");
             for (int I = 0; I < TOKENEMAIL.Length; I += 2)
             {
                 SD.ADDROW(); SD.D("TOKEN", TOKENEMAIL[I]); SD.D("EMAIL", TOKENEMAIL[I + 1]);
@@ -92,8 +92,8 @@ namespace CU.Tests
             foreach (string[] KV in new[] { new[] { "SERVERLINK", LINK }, new[] { "USER", USER }, new[] { "PASWOORD", G.AES.ENCODEB64(PW) },
                 new[] { "ENQSID", SID }, new[] { "MERGEKEY", "KEY" }, new[] { "MERGELABEL", LABEL } })
                 G.U.SetT(KV[0], KV[1], true);
-            G.U.WriteText("LABELS.txt", string.Join("=-\n", ("id token submitdate KEY GESLACHT LEEFTIJD " + COLS).Split(' ')) + "=-\n", UtilityClass.MAP.ENQ);
-            G.U.WriteText("SCOR_LOCAL.txt", "S.STRT(\"RDBENQ\"); while (S.NXT()) {}", UtilityClass.MAP.ENQ);
+            G.U.WriteText("LABELS.txt", string.Join("=-\n", ("id token submitdate KEY GESLACHT LEEFTIJD " + COLS).Split(' ')) + "=-\n", UtilityClass.MAP.ENQUETEMAP);
+            G.U.WriteText("SCOR_LOCAL.txt", "S.STRT(\"RDBENQ\"); while (S.NXT()) {}", UtilityClass.MAP.ENQUETEMAP);
         }
 
         [Fact]
