@@ -13,7 +13,6 @@ namespace CU
         {
             RijndaelManaged AES = new RijndaelManaged();
             MD5CryptoServiceProvider Hash_AES = new MD5CryptoServiceProvider();
-            String encrypted = "";
 
             try
             {
@@ -24,10 +23,9 @@ namespace CU
                 AES.Key = hash;
                 AES.Mode = CipherMode.ECB;
 
-                ICryptoTransform DESEncrypter = AES.CreateEncryptor();
+                ICryptoTransform Encryptor = AES.CreateEncryptor();
                 byte[] Buffer = Encoding.UTF8.GetBytes(input);
-                encrypted = Convert.ToBase64String(DESEncrypter.TransformFinalBlock(Buffer, 0, Buffer.Length));
-                return encrypted;
+                return Convert.ToBase64String(Encryptor.TransformFinalBlock(Buffer, 0, Buffer.Length));
             }
             catch (Exception ex)
             {
@@ -43,7 +41,6 @@ namespace CU
         {
             RijndaelManaged AES = new RijndaelManaged();
             MD5CryptoServiceProvider Hash_AES = new MD5CryptoServiceProvider();
-            String decrypted = "";
 
             try
             {
@@ -54,10 +51,9 @@ namespace CU
                 AES.Key = hash;
                 AES.Mode = CipherMode.ECB;
 
-                ICryptoTransform DESDecrypter = AES.CreateDecryptor();
+                ICryptoTransform Decryptor = AES.CreateDecryptor();
                 byte[] Buffer = Convert.FromBase64String(input);
-                decrypted = Encoding.UTF8.GetString(DESDecrypter.TransformFinalBlock(Buffer, 0, Buffer.Length));
-                return decrypted;
+                return Encoding.UTF8.GetString(Decryptor.TransformFinalBlock(Buffer, 0, Buffer.Length));
             }
             catch (Exception ex)
             {
