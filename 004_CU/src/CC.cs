@@ -49,13 +49,11 @@ namespace CU
             // leest FN
             // geeft terug de inhoud of ERR:
 
-            
-            string S = FN;
 
             try
             {
                 string SS;
-                StreamReader objReader = new StreamReader(S);
+                StreamReader objReader = new StreamReader(FN);
                 SS = objReader.ReadToEnd();
                 objReader.Close();
                 return SS;
@@ -73,14 +71,12 @@ namespace CU
             // returns true or false
 
 
-            string S = FN;
-
             try
             {
 
                 if (UTF8)
                 {
-                    System.IO.StreamWriter SW = new System.IO.StreamWriter(S, false, Encoding.UTF8);
+                    System.IO.StreamWriter SW = new System.IO.StreamWriter(FN, false, Encoding.UTF8);
                     // APPEND is false
                     SW.Write(DATA);
                     SW.Close();
@@ -88,7 +84,7 @@ namespace CU
                 else
                 {
 
-                    System.IO.StreamWriter SW = new System.IO.StreamWriter(S, APPEND);
+                    System.IO.StreamWriter SW = new System.IO.StreamWriter(FN, APPEND);
 
                     SW.Write(DATA);
                     SW.Close();

@@ -176,8 +176,7 @@ namespace CU
                 if (!FORCENEW) return false;
                 ADDROW();
                 D(MAINKEY, KEY);
-                int YY = C.Count - 1;
-                KEY2INDEX[KEY] = YY;
+                KEY2INDEX[KEY] = C.Count - 1;
                 return true;
             }
             int R = KEY2INDEX[KEY];

@@ -47,8 +47,7 @@ namespace CU
             catch { return "ERROR SERVER NIET BEREIKBAAR"; }
             
 
-            string requestMessage = MYCOMMAND;
-            byte[] requestBytes = System.Text.Encoding.UTF8.GetBytes(requestMessage);
+            byte[] requestBytes = System.Text.Encoding.UTF8.GetBytes(MYCOMMAND);
             requestStream.Write(requestBytes, 0, requestBytes.Length);
             requestStream.Close();
 

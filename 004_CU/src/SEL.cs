@@ -545,7 +545,7 @@ namespace CU
             }
 
 
-            FRM.Width = (int)FORMWIDTH;
+            FRM.Width = FORMWIDTH;
             int XT, I, J;
 
             const int HEIGHTR = 30;

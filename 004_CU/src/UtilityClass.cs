@@ -508,9 +508,7 @@ namespace CU
         /// </summary>
         public string GetNOW()
         {
-            string DAT="";
-            DAT = DateTime.Now.ToString("yyMMddHHmmss");
-            return DAT;
+            return DateTime.Now.ToString("yyMMddHHmmss");
 
         }
 
