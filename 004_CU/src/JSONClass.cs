@@ -53,15 +53,15 @@ namespace CU
 
 
 
-            WebResponse response1 = null;
+            WebResponse webResponse = null;
             try
             {
-                response1 = httpWebRequest.GetResponse();
-                response = ((HttpWebResponse)response1).StatusDescription;
+                webResponse = httpWebRequest.GetResponse();
+                response = ((HttpWebResponse)webResponse).StatusDescription;
 
                 // Get the stream containing content returned by the server.
 
-                requestStream = response1.GetResponseStream();
+                requestStream = webResponse.GetResponseStream();
                 StreamReader reader = new StreamReader(requestStream);
                 String RESULT = reader.ReadToEnd();
 
@@ -69,7 +69,7 @@ namespace CU
                 if (RESULT == "0")
                 {
                     response = "ERROR Login Failed";
-                    response1.Close();
+                    webResponse.Close();
                     return response;
                 }
 
@@ -78,14 +78,14 @@ namespace CU
                 // Clean up the streams.
                 reader.Close();
                 requestStream.Close();
-                response1.Close();
+                webResponse.Close();
 
 
                 return response;
             }
             catch (Exception ex)
             {
-                if (response1 != null) response1.Close();
+                if (webResponse != null) webResponse.Close();
                 G.U.ShowAlert(ex.Message);
 
                 return "ERROR";

@@ -477,8 +477,8 @@ namespace CU
         public string SEND_COMMAND(string MYCOMMAND)
         {
             string T = "";
-            using (System.Net.WebClient CC = new System.Net.WebClient())
-                T = CC.DownloadString(MYCOMMAND);
+            using (System.Net.WebClient WC = new System.Net.WebClient())
+                T = WC.DownloadString(MYCOMMAND);
             return T;
         }
         public void LOG_Open()
