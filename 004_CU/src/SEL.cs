@@ -46,8 +46,8 @@ namespace CU
             MULTISELECT = false;
 
 
-            int CNTROWSXSIX = 2;
-            if (MULTISELECT) { CNTROWSXSIX = 3; }
+            int CNTEXTRAROWS = 2;
+            if (MULTISELECT) { CNTEXTRAROWS = 3; }
             CATS.Clear();
 
             int XWITH,XT;
@@ -69,7 +69,7 @@ namespace CU
 
 
             FRM.Text = MES;
-            FRM.Height = (ANSWERS.Count + CNTROWSXSIX) * HEIGHTR + 40;
+            FRM.Height = (ANSWERS.Count + CNTEXTRAROWS) * HEIGHTR + 40;
             foreach (Control CT in FRM.Controls.Cast<Control>().ToList()) { CT.Dispose(); }
             FRM.Controls.Clear();
 
@@ -222,8 +222,8 @@ namespace CU
             MULTISELECT = MULTISELECT_;
             MakeUNIQUE = MakeUNIQUE_;
 
-            int CNTROWSXSIX = 2;
-            if (MULTISELECT) { CNTROWSXSIX = 3; }
+            int CNTEXTRAROWS = 2;
+            if (MULTISELECT) { CNTEXTRAROWS = 3; }
             CATS.Clear();
 
             int XWITH,XT;
@@ -263,7 +263,7 @@ namespace CU
 
 
             FRM.Text = MES;
-            FRM.Height = (C.Length + CNTROWSXSIX) * HEIGHTR + 40;
+            FRM.Height = (C.Length + CNTEXTRAROWS) * HEIGHTR + 40;
             foreach (Control CT in FRM.Controls.Cast<Control>().ToList()) { CT.Dispose(); }
             FRM.Controls.Clear();
 
