@@ -51,9 +51,7 @@ namespace CU
             return true;
         }
 
-        public enum MAP {ENQUETEMAP,INTERNALMAP,TEMP,ENQUETEPARAMETERS,GLOBALPARAMETERS,LSDBrootMAP, IDLE,
-            ENQ = ENQUETEMAP, PROGRAMDIR = ENQUETEMAP, ROOT = LSDBrootMAP, TMP = TEMP, ffSETUP = TEMP, SERTIFIKAAT = TEMP, PAR = GLOBALPARAMETERS,
-            ALIAS = IDLE, DATAMAP = IDLE, LSDBMAP = IDLE, STREAMMAP = IDLE }
+        public enum MAP {ENQUETEMAP,INTERNALMAP,TEMP,ENQUETEPARAMETERS,GLOBALPARAMETERS,LSDBrootMAP, IDLE }
         /// <summary>
         /// Resolves FN against the chosen base folder. TEMP and both PARAMETERS bases create their
         /// folder on demand. IDLE returns FN unchanged, and "" means the base could not be
@@ -479,8 +477,8 @@ namespace CU
         public string SEND_COMMAND(string MYCOMMAND)
         {
             string T = "";
-            using (System.Net.WebClient CC = new System.Net.WebClient())
-                T = CC.DownloadString(MYCOMMAND);
+            using (System.Net.WebClient WC = new System.Net.WebClient())
+                T = WC.DownloadString(MYCOMMAND);
             return T;
         }
         public void LOG_Open()
@@ -510,9 +508,7 @@ namespace CU
         /// </summary>
         public string GetNOW()
         {
-            string DAT="";
-            DAT = DateTime.Now.ToString("yyMMddHHmmss");
-            return DAT;
+            return DateTime.Now.ToString("yyMMddHHmmss");
 
         }
 
