@@ -50,7 +50,7 @@ Public Class MAIN_PROJECT_Class
 
   Sub ChangeServer()
     Dim M As New FENVONEX.SELECTClass
-    Dim T = Cls.C.GetSERVERS
+    Dim T = CU.CC.C.GetSERVERS
 
     Dim X = G.P.SERVERLINK
     Dim QF = X.Replace("http://", "").Replace("https://", "").Replace("/index.php/admin/remotecontrol", "")
@@ -71,7 +71,7 @@ Public Class MAIN_PROJECT_Class
     G.P.ENQUETELISTRAW = ""      'nieuwe server nieuwe enquetes lijst
 
     ' Version 3 servers use ";" as the CSV delimiter, all others ",".
-    If Cls.C.GetSERVERVERSION(G.P.SERVERLINK) = 3 Then
+    If CU.CC.C.GetSERVERVERSION(G.P.SERVERLINK) = 3 Then
       G.P.CSVDELIM = ";"
     Else
       G.P.CSVDELIM = ","
@@ -155,13 +155,13 @@ Public Class MAIN_PROJECT_Class
     G.P.ENQUETELISTRAW = ""      'nieuwe user nieuwe enquetes lijst
 
 
-    Cls.C.POPZANDLOPER(True)
+    CU.CC.C.POPZANDLOPER(True)
     If Not G.JSON.Contact() Then
-      Cls.C.POPZANDLOPER(False)
+      CU.CC.C.POPZANDLOPER(False)
       G.P.USERISOK = False
       Exit Sub
     End If
-    Cls.C.POPZANDLOPER(False)
+    CU.CC.C.POPZANDLOPER(False)
 
     MsgBox("gebruikersnaam en paswoord is gevalideerd")
     ' Set only after Contact succeeded with the new credentials.
@@ -566,26 +566,26 @@ Public Class MAIN_PROJECT_Class
     ' DoEvents lets the new title paint before the slow work starts.
     My.Application.DoEvents()
 
-    Cls.C.POPZANDLOPER(True)
+    CU.CC.C.POPZANDLOPER(True)
 
     My.Application.DoEvents()
 
     If Not G.P.RESPONSESLOADED Then
-      Cls.C.POPZANDLOPER(False)
+      CU.CC.C.POPZANDLOPER(False)
       MsgBox(" waarschuwing: de responses zijn niet geladen")
       MENU_STELVRAGENIN = False
       Exit Function
     End If
 
     If Not G.P.GROEPENLOADED Then
-      Cls.C.POPZANDLOPER(False)
+      CU.CC.C.POPZANDLOPER(False)
       MsgBox(" waarschuwing: de groepen zijn niet geladen")
       MENU_STELVRAGENIN = False
       Exit Function
     End If
 
     Dim JA As Boolean
-    Cls.C.POPZANDLOPER(False)
+    CU.CC.C.POPZANDLOPER(False)
 
     JA = MENU_STELVRAGENIN1()
 
@@ -1495,7 +1495,7 @@ Public Class MAIN_PROJECT_Class
 
     Dim CCSHORT As String = G.P.GetFULLNAMEinENQ("RESPONSDATA_long.TXT")
     Dim FULL As String = G.P.GetFULLNAMEinENQ("LONGLABELS.TXT")
-    Dim CC As String = Cls.C.GetText(FULL)
+    Dim CC As String = CU.CC.C.GetText(FULL)
 
     ' A result starting with "ERR" means no saved selection, so the choices are built from the
     ' long data header as a "|"-separated list.
@@ -1510,7 +1510,7 @@ Public Class MAIN_PROJECT_Class
 
     CC = G.S.Go(CC, "Kies de velden waarvoor u de volledige antwoorden wilt", True, False)
     ' The selection is saved only when longer than 5 characters.
-    If CC.Length > 5 Then Cls.C.WriteText(FULL, CC, False, False)
+    If CC.Length > 5 Then CU.CC.C.WriteText(FULL, CC, False, False)
   End Sub
 
 End Class
