@@ -136,7 +136,7 @@ Public Class MAIN_Class
     '
     '---------------------------------
     '
-    Private Sub MAIN_MENUclass_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub MAIN_Class_Load(sender As Object, e As EventArgs) Handles Me.Load
         ' The window is forced to full screen width at the top left, and only 100 high, before the
         ' logo is placed.
         Me.Width = Screen.PrimaryScreen.Bounds.Width
@@ -191,10 +191,7 @@ Public Class MAIN_Class
             Case MENM.RAPPORT
         End Select
     End Sub
-    ''' <summary>
-    ''' This handler serves DG_PROJECT despite its name.
-    ''' </summary>
-    Private Sub DG4_CellClick(sender As Object, e As DataGridViewCellEventArgs) Handles DG_PROJECT.CellClick
+    Private Sub DG_PROJECT_CellClick(sender As Object, e As DataGridViewCellEventArgs) Handles DG_PROJECT.CellClick
         Dim ROW As Integer
         Dim COL As Integer
         ROW = e.RowIndex
@@ -219,11 +216,11 @@ Public Class MAIN_Class
     '
     ' MENUBAR EVENTS
     ' MENUBAR TAKK PROJECT
-    Private Sub M_PROJECT_SELECTSERVER_Click(sender As Object, e As EventArgs) Handles M_ENQUETE_SELECTSERVER.Click
+    Private Sub M_ENQUETE_SELECTSERVER_Click(sender As Object, e As EventArgs) Handles M_ENQUETE_SELECTSERVER.Click
         HideAll()
         G.MAIN_PROJECT.ChangeServer()
     End Sub
-    Private Sub M_PROJECT_CHANGEUSER_Click(sender As Object, e As EventArgs) Handles M_ENQUETE_CHANGEUSER.Click
+    Private Sub M_ENQUETE_CHANGEUSER_Click(sender As Object, e As EventArgs) Handles M_ENQUETE_CHANGEUSER.Click
         HideAll()
         G.MAIN_PROJECT.ChangeUser()
     End Sub
