@@ -367,7 +367,7 @@ Public Class MAIN_Class
         Dim TF As String
         Dim DIRF As String
         DIRF = CU.G.P.GetFULLNAMEinENQ("\HISTORY")
-        Dim SEL1AS As New CU.SEL
+        Dim SELECTOR As New CU.SEL
         If Not CU.G.U.DirectoryExists(DIRF) Then
             MsgBox("Er bestaan nog geen vorige versies")
             Exit Sub
@@ -382,7 +382,7 @@ Public Class MAIN_Class
             ' Each key is prefixed with "|", so the list handed to SEL.Go starts with a separator.
             TF = TF & "|" & TFDATE
         Next
-        TF = SEL1AS.Go(TF, "selecteer", False, False)
+        TF = SELECTOR.Go(TF, "selecteer", False, False)
         ' An empty choice leaves PREV_RDBTOTAL_DATE and the menu text unchanged.
         If TF = "" Then Exit Sub
         CU.G.P.PREV_RDBTOTAL_DATE = TF
@@ -515,10 +515,10 @@ Public Class MAIN_Class
         MsgBox(U & " " & P)
     End Sub
     Private Sub M_DEVELOPER_TEST1_2()
-        Dim idLRSV As String
+        Dim JOB As String
         '
-        idLRSV = "WWWSURVEYEXAMPLE_lsdb_626281_KORTETESTDEMO"
-        CUTSK.FAST_RELOAD.F.ReLoad(idLRSV)
+        JOB = "WWWSURVEYEXAMPLE_lsdb_626281_KORTETESTDEMO"
+        CUTSK.FAST_RELOAD.F.ReLoad(JOB)
     End Sub
     Private Sub M_DEVELOPER_TEST1_3()
         Dim S As New CU.SEL
@@ -713,17 +713,17 @@ Public Class MAIN_Class
     '
     '
     Public Sub UpdateSelectie()
-        Dim dag_i As Integer
-        Dim dag_s As String
+        Dim SLOT As Integer
+        Dim SELNAAM As String
         ' The array holds indexes 0 to 6. Index 0 is unused, so indexes line up with slot numbers.
-        Dim dag_tips(6) As String
+        Dim SLOTTEXT(6) As String
         Dim X As New Xml.XmlDocument
         Dim ELIN As Xml.XmlElement
         Dim TFULL As String
         '
-        For dag_i = 1 To 6
-            dag_tips(dag_i) = "Selectie" & dag_i
-            TFULL = CU.G.P.GetFULLNAMEinENQ("DRAAITABEL" & dag_i & ".XML")
+        For SLOT = 1 To 6
+            SLOTTEXT(SLOT) = "Selectie" & SLOT
+            TFULL = CU.G.P.GetFULLNAMEinENQ("DRAAITABEL" & SLOT & ".XML")
             If My.Computer.FileSystem.FileExists(TFULL) Then
                 ' One XmlDocument is reused; each Load replaces the previous file's content.
                 X.Load(TFULL)
@@ -731,17 +731,17 @@ Public Class MAIN_Class
                 ' A slot file without SELECTIENAAM keeps the plain label, for example "Selectie3".
                 ' With a name it becomes "Selectie3: " followed by that name.
                 If ELIN.HasAttribute("SELECTIENAAM") Then
-                    dag_s = ELIN.GetAttribute("SELECTIENAAM")
-                    dag_tips(dag_i) = dag_tips(dag_i) & ": " & dag_s
+                    SELNAAM = ELIN.GetAttribute("SELECTIENAAM")
+                    SLOTTEXT(SLOT) = SLOTTEXT(SLOT) & ": " & SELNAAM
                 End If
             End If
         Next
-        G.MAIN.M_SELECTIE_GO1.Text = dag_tips(1)
-        G.MAIN.M_SELECTIE_GO2.Text = dag_tips(2)
-        G.MAIN.M_SELECTIE_GO3.Text = dag_tips(3)
-        G.MAIN.M_SELECTIE_GO4.Text = dag_tips(4)
-        G.MAIN.M_SELECTIE_GO5.Text = dag_tips(5)
-        G.MAIN.M_SELECTIE_GO6.Text = dag_tips(6)
+        G.MAIN.M_SELECTIE_GO1.Text = SLOTTEXT(1)
+        G.MAIN.M_SELECTIE_GO2.Text = SLOTTEXT(2)
+        G.MAIN.M_SELECTIE_GO3.Text = SLOTTEXT(3)
+        G.MAIN.M_SELECTIE_GO4.Text = SLOTTEXT(4)
+        G.MAIN.M_SELECTIE_GO5.Text = SLOTTEXT(5)
+        G.MAIN.M_SELECTIE_GO6.Text = SLOTTEXT(6)
     End Sub
     '
     Public Sub SaveLocalFile(ByVal PREAMBLE As String, ByVal TDATA As String)

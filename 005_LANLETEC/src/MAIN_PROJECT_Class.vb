@@ -1493,7 +1493,7 @@ Public Class MAIN_PROJECT_Class
 
     Dim KEUZELIST As String
 
-    Dim CCSHORT As String = G.P.GetFULLNAMEinENQ("RESPONSDATA_long.TXT")
+    Dim FULLDATA As String = G.P.GetFULLNAMEinENQ("RESPONSDATA_long.TXT")
     Dim FULL As String = G.P.GetFULLNAMEinENQ("LONGLABELS.TXT")
     Dim CC As String = CU.CC.C.GetText(FULL)
 
@@ -1501,7 +1501,7 @@ Public Class MAIN_PROJECT_Class
     ' long data header as a "|"-separated list.
     If CC.StartsWith("ERR") Then
       CC = ""
-      CCCOL = FENVONEX.G.U.ConvertDelimitedCSV(CCSHORT)
+      CCCOL = FENVONEX.G.U.ConvertDelimitedCSV(FULLDATA)
       CCX = CCCOL.Item(1)
       For Each CC2 In CCX
         CC &= "|" & CC2
