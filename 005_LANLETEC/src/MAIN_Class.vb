@@ -192,11 +192,7 @@ Public Class MAIN_Class
         End Select
     End Sub
     Private Sub DG_PROJECT_CellClick(sender As Object, e As DataGridViewCellEventArgs) Handles DG_PROJECT.CellClick
-        Dim ROW As Integer
-        Dim COL As Integer
-        ROW = e.RowIndex
-        COL = e.ColumnIndex
-        G.MAIN_PROJECT.GROEPEN_CellClick(ROW, COL)
+        G.MAIN_PROJECT.GROEPEN_CellClick(e.RowIndex, e.ColumnIndex)
     End Sub
     Private Sub DT_WORK_CellClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles DT_WORK.ColumnHeaderMouseClick
         G.DT.DT_WORK_CellClick(e.RowIndex, e.ColumnIndex)
@@ -273,11 +269,9 @@ Public Class MAIN_Class
         G.MAIN_PROJECT.SelectPROJECT()
         UpdateTitel() ' na setprpject
         UpdateSelectie()
-        Dim TSX As String
-        TSX = CU.G.P.ENQNAME
         ' Merge projects never show KEY and LABEL. Other projects show them only in experimental
         ' mode; this branch never hides them.
-        If TSX.Contains("###MERGE") Then
+        If CU.G.P.ENQNAME.Contains("###MERGE") Then
             M_SELECTIE_KEY.Visible = False
             M_SELECTIE_LABEL.Visible = False
         Else

@@ -312,8 +312,7 @@ Public Class MAIN_PROJECT_Class
       Exit Function
     End If
 
-    Dim dd = GetResponses()
-    If Not dd Then
+    If Not GetResponses() Then
       MENU_LOADresponses = False
       Exit Function
     Else
@@ -325,10 +324,9 @@ Public Class MAIN_PROJECT_Class
           Return False
         End If
         Dim SCORFULL As String = G.U.GetMAP("SCOR_LOCAL.txt", CU.UtilityClass.MAP.PROGRAMDIR)
-        Dim MM = G.MAIN.TASK_JS.EVALUATE_SCORING(10000, SCORFULL)
 
 
-        If MM Then
+        If G.MAIN.TASK_JS.EVALUATE_SCORING(10000, SCORFULL) Then
           MsgBox("SCORING updated")
         Else
           MsgBox("no SCORING do START/RESET")
@@ -584,12 +582,9 @@ Public Class MAIN_PROJECT_Class
       Exit Function
     End If
 
-    Dim JA As Boolean
     CU.CC.C.POPZANDLOPER(False)
 
-    JA = MENU_STELVRAGENIN1()
-
-    If Not JA Then
+    If Not MENU_STELVRAGENIN1() Then
       G.MAIN.Text = " FOUT "
       MENU_STELVRAGENIN = False
       Exit Function
@@ -1057,9 +1052,8 @@ Public Class MAIN_PROJECT_Class
     End If
 
     Dim FULLSCOR = G.P.GetFULLNAMEinENQ("SCOR_LOCAL.txt")
-    Dim MM = G.MAIN.TASK_JS.EVALUATE_SCORING(10000, FULLSCOR)
 
-    If MM Then
+    If G.MAIN.TASK_JS.EVALUATE_SCORING(10000, FULLSCOR) Then
       G.P.VRAGENLOADED = True
     Else
       MsgBox("no SCORING do START/RESET")
@@ -1277,7 +1271,6 @@ Public Class MAIN_PROJECT_Class
   End Sub
 
   Sub ReloadProjecten()
-    Dim F As System.Collections.SortedList
 
     If Not CheckUser() Then
       Exit Sub
@@ -1287,7 +1280,7 @@ Public Class MAIN_PROJECT_Class
       Exit Sub
     End If
 
-    F = GETSURVEYS_JSON()
+    GETSURVEYS_JSON()
 
   End Sub
 
@@ -1389,8 +1382,7 @@ Public Class MAIN_PROJECT_Class
 
 
     ' The chosen surveys are stored as a string; SelectPROJECT turns it back into a SortedList.
-    Dim S2JSON As String = G.XMLPLUS.SortedList2S(LIST_SURVEYS)
-    G.P.ENQUETELISTRAW = S2JSON
+    G.P.ENQUETELISTRAW = G.XMLPLUS.SortedList2S(LIST_SURVEYS)
     Return LIST_SURVEYS
 
   End Function
@@ -1424,9 +1416,7 @@ Public Class MAIN_PROJECT_Class
     Dim ss As List(Of String) = G.U.GetDirectories(G.ROOTDIR & "\\ENQUETES", False)
     For Each MERGE In ss
       If MERGE.Contains("###MERGE") Or MERGE.Contains("###LIFEGUIDE") Then
-        Dim CC = My.Computer.FileSystem.GetFileInfo(MERGE)
-        Dim NAME = CC.Name
-        MERGES.Add(NAME)
+        MERGES.Add(My.Computer.FileSystem.GetFileInfo(MERGE).Name)
       End If
     Next
 
