@@ -585,8 +585,8 @@ Public Class MAIN_Class
     End Sub
     '
     Private Sub M_JOB_Click(sender As Object, e As EventArgs) Handles M_JOB.Click
-        ' Tag is expected to be 1 or 2 and flips between them. Any other value leaves the menu and
-        ' the report unchanged.
+        ' TASK_RAPP.menuOPEN shows M_JOB with Tag 2, and each click flips Tag between 2 and 1. An
+        ' unset Tag leaves the menu and the report unchanged.
         If M_JOB.Tag = 2 Then
             RTF_RAPPORT.Visible = False
             M_JOB.Tag = 1
