@@ -83,8 +83,6 @@ Public Class MAIN_PROJECT_Class
 
 
   Sub ChangeUser()
-    Dim H As New FENVONEX.SELECTClass
-
     Dim FORMM As New MAIN_PROJECT_USER
     Dim DIRDEF As String
     FORMM.Text = "Geef uw (Limesurvey) gebruikersnaam en paswoord in of type DEMO(zonder paswoord)"
@@ -991,7 +989,6 @@ Public Class MAIN_PROJECT_Class
   Sub butVERDER()
     Dim TXTFULL As String = G.P.GetFULLNAMEinENQ("LABELS.txt")
     Dim writer As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(TXTFULL, False)
-    Dim INSTR As String
     Dim SCRIPTVELD As String
     ' Written in LABELSCOL order as "label=field", the format MENU_STELVRAGENIN1 reads back.
     For Each LABELCOL As String In LABELSCOL
@@ -1478,10 +1475,6 @@ Public Class MAIN_PROJECT_Class
   Sub ButSelectLongData()
     Dim CCCOL As Collection
     Dim CCX As Collection
-
-    Dim XR As New SortedList
-
-    Dim KEUZELIST As String
 
     Dim FULLDATA As String = G.P.GetFULLNAMEinENQ("RESPONSDATA_long.TXT")
     Dim FULL As String = G.P.GetFULLNAMEinENQ("LONGLABELS.TXT")
