@@ -528,22 +528,19 @@ Public Class MAIN_PROJECT_Class
 
           Dim P2 = C2.DIC("title")
           Dim XQ As System.Xml.XmlElement
-          ' sessionkey is reused to hold the question title; the session was released earlier in
-          ' this method.
-          sessionkey = P2.S
 
           ' With IS271 set, titles that are purely numeric get no Q node.
           If G.P.IS271 Then
-            If IsNumeric(sessionkey) Then
+            If IsNumeric(P2.S) Then
             Else
               XQ = XMLSource.CreateElement("Q")
               XGROEP.AppendChild(XQ)
-              XQ.SetAttribute("QNAAM", sessionkey)
+              XQ.SetAttribute("QNAAM", P2.S)
             End If
           Else
             XQ = XMLSource.CreateElement("Q")
             XGROEP.AppendChild(XQ)
-            XQ.SetAttribute("QNAAM", sessionkey)
+            XQ.SetAttribute("QNAAM", P2.S)
           End If
         Next
       End If
