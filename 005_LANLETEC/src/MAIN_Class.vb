@@ -136,7 +136,7 @@ Public Class MAIN_Class
     '
     '---------------------------------
     '
-    Private Sub MAIN_MENUclass_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub MAIN_Class_Load(sender As Object, e As EventArgs) Handles Me.Load
         ' The window is forced to full screen width at the top left, and only 100 high, before the
         ' logo is placed.
         Me.Width = Screen.PrimaryScreen.Bounds.Width
@@ -191,15 +191,8 @@ Public Class MAIN_Class
             Case MENM.RAPPORT
         End Select
     End Sub
-    ''' <summary>
-    ''' This handler serves DG_PROJECT despite its name.
-    ''' </summary>
-    Private Sub DG4_CellClick(sender As Object, e As DataGridViewCellEventArgs) Handles DG_PROJECT.CellClick
-        Dim ROW As Integer
-        Dim COL As Integer
-        ROW = e.RowIndex
-        COL = e.ColumnIndex
-        G.MAIN_PROJECT.GROEPEN_CellClick(ROW, COL)
+    Private Sub DG_PROJECT_CellClick(sender As Object, e As DataGridViewCellEventArgs) Handles DG_PROJECT.CellClick
+        G.MAIN_PROJECT.GROEPEN_CellClick(e.RowIndex, e.ColumnIndex)
     End Sub
     Private Sub DT_WORK_CellClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles DT_WORK.ColumnHeaderMouseClick
         G.DT.DT_WORK_CellClick(e.RowIndex, e.ColumnIndex)
@@ -219,11 +212,11 @@ Public Class MAIN_Class
     '
     ' MENUBAR EVENTS
     ' MENUBAR TAKK PROJECT
-    Private Sub M_PROJECT_SELECTSERVER_Click(sender As Object, e As EventArgs) Handles M_ENQUETE_SELECTSERVER.Click
+    Private Sub M_ENQUETE_SELECTSERVER_Click(sender As Object, e As EventArgs) Handles M_ENQUETE_SELECTSERVER.Click
         HideAll()
         G.MAIN_PROJECT.ChangeServer()
     End Sub
-    Private Sub M_PROJECT_CHANGEUSER_Click(sender As Object, e As EventArgs) Handles M_ENQUETE_CHANGEUSER.Click
+    Private Sub M_ENQUETE_CHANGEUSER_Click(sender As Object, e As EventArgs) Handles M_ENQUETE_CHANGEUSER.Click
         HideAll()
         G.MAIN_PROJECT.ChangeUser()
     End Sub
@@ -276,11 +269,9 @@ Public Class MAIN_Class
         G.MAIN_PROJECT.SelectPROJECT()
         UpdateTitel() ' na setprpject
         UpdateSelectie()
-        Dim TSX As String
-        TSX = CU.G.P.ENQNAME
         ' Merge projects never show KEY and LABEL. Other projects show them only in experimental
         ' mode; this branch never hides them.
-        If TSX.Contains("###MERGE") Then
+        If CU.G.P.ENQNAME.Contains("###MERGE") Then
             M_SELECTIE_KEY.Visible = False
             M_SELECTIE_LABEL.Visible = False
         Else
@@ -370,7 +361,7 @@ Public Class MAIN_Class
         Dim TF As String
         Dim DIRF As String
         DIRF = CU.G.P.GetFULLNAMEinENQ("\HISTORY")
-        Dim SEL1AS As New CU.SEL
+        Dim SELECTOR As New CU.SEL
         If Not CU.G.U.DirectoryExists(DIRF) Then
             MsgBox("Er bestaan nog geen vorige versies")
             Exit Sub
@@ -385,7 +376,7 @@ Public Class MAIN_Class
             ' Each key is prefixed with "|", so the list handed to SEL.Go starts with a separator.
             TF = TF & "|" & TFDATE
         Next
-        TF = SEL1AS.Go(TF, "selecteer", False, False)
+        TF = SELECTOR.Go(TF, "selecteer", False, False)
         ' An empty choice leaves PREV_RDBTOTAL_DATE and the menu text unchanged.
         If TF = "" Then Exit Sub
         CU.G.P.PREV_RDBTOTAL_DATE = TF
@@ -518,10 +509,10 @@ Public Class MAIN_Class
         MsgBox(U & " " & P)
     End Sub
     Private Sub M_DEVELOPER_TEST1_2()
-        Dim idLRSV As String
+        Dim JOB As String
         '
-        idLRSV = "WWWSURVEYEXAMPLE_lsdb_626281_KORTETESTDEMO"
-        CUTSK.FAST_RELOAD.F.ReLoad(idLRSV)
+        JOB = "WWWSURVEYEXAMPLE_lsdb_626281_KORTETESTDEMO"
+        CUTSK.FAST_RELOAD.F.ReLoad(JOB)
     End Sub
     Private Sub M_DEVELOPER_TEST1_3()
         Dim S As New CU.SEL
@@ -594,8 +585,8 @@ Public Class MAIN_Class
     End Sub
     '
     Private Sub M_JOB_Click(sender As Object, e As EventArgs) Handles M_JOB.Click
-        ' Tag is expected to be 1 or 2 and flips between them. Any other value leaves the menu and
-        ' the report unchanged.
+        ' TASK_RAPP.menuOPEN shows M_JOB with Tag 2, and each click flips Tag between 2 and 1. An
+        ' unset Tag leaves the menu and the report unchanged.
         If M_JOB.Tag = 2 Then
             RTF_RAPPORT.Visible = False
             M_JOB.Tag = 1
@@ -716,17 +707,17 @@ Public Class MAIN_Class
     '
     '
     Public Sub UpdateSelectie()
-        Dim dag_i As Integer
-        Dim dag_s As String
+        Dim SLOT As Integer
+        Dim SELNAAM As String
         ' The array holds indexes 0 to 6. Index 0 is unused, so indexes line up with slot numbers.
-        Dim dag_tips(6) As String
+        Dim SLOTTEXT(6) As String
         Dim X As New Xml.XmlDocument
         Dim ELIN As Xml.XmlElement
         Dim TFULL As String
         '
-        For dag_i = 1 To 6
-            dag_tips(dag_i) = "Selectie" & dag_i
-            TFULL = CU.G.P.GetFULLNAMEinENQ("DRAAITABEL" & dag_i & ".XML")
+        For SLOT = 1 To 6
+            SLOTTEXT(SLOT) = "Selectie" & SLOT
+            TFULL = CU.G.P.GetFULLNAMEinENQ("DRAAITABEL" & SLOT & ".XML")
             If My.Computer.FileSystem.FileExists(TFULL) Then
                 ' One XmlDocument is reused; each Load replaces the previous file's content.
                 X.Load(TFULL)
@@ -734,17 +725,17 @@ Public Class MAIN_Class
                 ' A slot file without SELECTIENAAM keeps the plain label, for example "Selectie3".
                 ' With a name it becomes "Selectie3: " followed by that name.
                 If ELIN.HasAttribute("SELECTIENAAM") Then
-                    dag_s = ELIN.GetAttribute("SELECTIENAAM")
-                    dag_tips(dag_i) = dag_tips(dag_i) & ": " & dag_s
+                    SELNAAM = ELIN.GetAttribute("SELECTIENAAM")
+                    SLOTTEXT(SLOT) = SLOTTEXT(SLOT) & ": " & SELNAAM
                 End If
             End If
         Next
-        G.MAIN.M_SELECTIE_GO1.Text = dag_tips(1)
-        G.MAIN.M_SELECTIE_GO2.Text = dag_tips(2)
-        G.MAIN.M_SELECTIE_GO3.Text = dag_tips(3)
-        G.MAIN.M_SELECTIE_GO4.Text = dag_tips(4)
-        G.MAIN.M_SELECTIE_GO5.Text = dag_tips(5)
-        G.MAIN.M_SELECTIE_GO6.Text = dag_tips(6)
+        G.MAIN.M_SELECTIE_GO1.Text = SLOTTEXT(1)
+        G.MAIN.M_SELECTIE_GO2.Text = SLOTTEXT(2)
+        G.MAIN.M_SELECTIE_GO3.Text = SLOTTEXT(3)
+        G.MAIN.M_SELECTIE_GO4.Text = SLOTTEXT(4)
+        G.MAIN.M_SELECTIE_GO5.Text = SLOTTEXT(5)
+        G.MAIN.M_SELECTIE_GO6.Text = SLOTTEXT(6)
     End Sub
     '
     Public Sub SaveLocalFile(ByVal PREAMBLE As String, ByVal TDATA As String)

@@ -50,7 +50,7 @@ Public Class MAIN_PROJECT_Class
 
   Sub ChangeServer()
     Dim M As New FENVONEX.SELECTClass
-    Dim T = Cls.C.GetSERVERS
+    Dim T = CU.CC.C.GetSERVERS
 
     Dim X = G.P.SERVERLINK
     Dim QF = X.Replace("http://", "").Replace("https://", "").Replace("/index.php/admin/remotecontrol", "")
@@ -71,7 +71,7 @@ Public Class MAIN_PROJECT_Class
     G.P.ENQUETELISTRAW = ""      'nieuwe server nieuwe enquetes lijst
 
     ' Version 3 servers use ";" as the CSV delimiter, all others ",".
-    If Cls.C.GetSERVERVERSION(G.P.SERVERLINK) = 3 Then
+    If CU.CC.C.GetSERVERVERSION(G.P.SERVERLINK) = 3 Then
       G.P.CSVDELIM = ";"
     Else
       G.P.CSVDELIM = ","
@@ -83,8 +83,6 @@ Public Class MAIN_PROJECT_Class
 
 
   Sub ChangeUser()
-    Dim H As New FENVONEX.SELECTClass
-
     Dim FORMM As New MAIN_PROJECT_USER
     Dim DIRDEF As String
     FORMM.Text = "Geef uw (Limesurvey) gebruikersnaam en paswoord in of type DEMO(zonder paswoord)"
@@ -155,13 +153,13 @@ Public Class MAIN_PROJECT_Class
     G.P.ENQUETELISTRAW = ""      'nieuwe user nieuwe enquetes lijst
 
 
-    Cls.C.POPZANDLOPER(True)
+    CU.CC.C.POPZANDLOPER(True)
     If Not G.JSON.Contact() Then
-      Cls.C.POPZANDLOPER(False)
+      CU.CC.C.POPZANDLOPER(False)
       G.P.USERISOK = False
       Exit Sub
     End If
-    Cls.C.POPZANDLOPER(False)
+    CU.CC.C.POPZANDLOPER(False)
 
     MsgBox("gebruikersnaam en paswoord is gevalideerd")
     ' Set only after Contact succeeded with the new credentials.
@@ -312,8 +310,7 @@ Public Class MAIN_PROJECT_Class
       Exit Function
     End If
 
-    Dim dd = GetResponses()
-    If Not dd Then
+    If Not GetResponses() Then
       MENU_LOADresponses = False
       Exit Function
     Else
@@ -325,10 +322,9 @@ Public Class MAIN_PROJECT_Class
           Return False
         End If
         Dim SCORFULL As String = G.U.GetMAP("SCOR_LOCAL.txt", CU.UtilityClass.MAP.ENQUETEMAP)
-        Dim MM = G.MAIN.TASK_JS.EVALUATE_SCORING(10000, SCORFULL)
 
 
-        If MM Then
+        If G.MAIN.TASK_JS.EVALUATE_SCORING(10000, SCORFULL) Then
           MsgBox("SCORING updated")
         Else
           MsgBox("no SCORING do START/RESET")
@@ -532,22 +528,19 @@ Public Class MAIN_PROJECT_Class
 
           Dim P2 = C2.DIC("title")
           Dim XQ As System.Xml.XmlElement
-          ' sessionkey is reused to hold the question title; the session was released earlier in
-          ' this method.
-          sessionkey = P2.S
 
           ' With IS271 set, titles that are purely numeric get no Q node.
           If G.P.IS271 Then
-            If IsNumeric(sessionkey) Then
+            If IsNumeric(P2.S) Then
             Else
               XQ = XMLSource.CreateElement("Q")
               XGROEP.AppendChild(XQ)
-              XQ.SetAttribute("QNAAM", sessionkey)
+              XQ.SetAttribute("QNAAM", P2.S)
             End If
           Else
             XQ = XMLSource.CreateElement("Q")
             XGROEP.AppendChild(XQ)
-            XQ.SetAttribute("QNAAM", sessionkey)
+            XQ.SetAttribute("QNAAM", P2.S)
           End If
         Next
       End If
@@ -566,30 +559,27 @@ Public Class MAIN_PROJECT_Class
     ' DoEvents lets the new title paint before the slow work starts.
     My.Application.DoEvents()
 
-    Cls.C.POPZANDLOPER(True)
+    CU.CC.C.POPZANDLOPER(True)
 
     My.Application.DoEvents()
 
     If Not G.P.RESPONSESLOADED Then
-      Cls.C.POPZANDLOPER(False)
+      CU.CC.C.POPZANDLOPER(False)
       MsgBox(" waarschuwing: de responses zijn niet geladen")
       MENU_STELVRAGENIN = False
       Exit Function
     End If
 
     If Not G.P.GROEPENLOADED Then
-      Cls.C.POPZANDLOPER(False)
+      CU.CC.C.POPZANDLOPER(False)
       MsgBox(" waarschuwing: de groepen zijn niet geladen")
       MENU_STELVRAGENIN = False
       Exit Function
     End If
 
-    Dim JA As Boolean
-    Cls.C.POPZANDLOPER(False)
+    CU.CC.C.POPZANDLOPER(False)
 
-    JA = MENU_STELVRAGENIN1()
-
-    If Not JA Then
+    If Not MENU_STELVRAGENIN1() Then
       G.MAIN.Text = " FOUT "
       MENU_STELVRAGENIN = False
       Exit Function
@@ -996,7 +986,6 @@ Public Class MAIN_PROJECT_Class
   Sub butVERDER()
     Dim TXTFULL As String = G.P.GetFULLNAMEinENQ("LABELS.txt")
     Dim writer As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(TXTFULL, False)
-    Dim INSTR As String
     Dim SCRIPTVELD As String
     ' Written in LABELSCOL order as "label=field", the format MENU_STELVRAGENIN1 reads back.
     For Each LABELCOL As String In LABELSCOL
@@ -1057,9 +1046,8 @@ Public Class MAIN_PROJECT_Class
     End If
 
     Dim FULLSCOR = G.P.GetFULLNAMEinENQ("SCOR_LOCAL.txt")
-    Dim MM = G.MAIN.TASK_JS.EVALUATE_SCORING(10000, FULLSCOR)
 
-    If MM Then
+    If G.MAIN.TASK_JS.EVALUATE_SCORING(10000, FULLSCOR) Then
       G.P.VRAGENLOADED = True
     Else
       MsgBox("no SCORING do START/RESET")
@@ -1277,7 +1265,6 @@ Public Class MAIN_PROJECT_Class
   End Sub
 
   Sub ReloadProjecten()
-    Dim F As System.Collections.SortedList
 
     If Not CheckUser() Then
       Exit Sub
@@ -1287,7 +1274,7 @@ Public Class MAIN_PROJECT_Class
       Exit Sub
     End If
 
-    F = GETSURVEYS_JSON()
+    GETSURVEYS_JSON()
 
   End Sub
 
@@ -1389,8 +1376,7 @@ Public Class MAIN_PROJECT_Class
 
 
     ' The chosen surveys are stored as a string; SelectPROJECT turns it back into a SortedList.
-    Dim S2JSON As String = G.XMLPLUS.SortedList2S(LIST_SURVEYS)
-    G.P.ENQUETELISTRAW = S2JSON
+    G.P.ENQUETELISTRAW = G.XMLPLUS.SortedList2S(LIST_SURVEYS)
     Return LIST_SURVEYS
 
   End Function
@@ -1424,9 +1410,7 @@ Public Class MAIN_PROJECT_Class
     Dim ss As List(Of String) = G.U.GetDirectories(G.ROOTDIR & "\\ENQUETES", False)
     For Each MERGE In ss
       If MERGE.Contains("###MERGE") Or MERGE.Contains("###LIFEGUIDE") Then
-        Dim CC = My.Computer.FileSystem.GetFileInfo(MERGE)
-        Dim NAME = CC.Name
-        MERGES.Add(NAME)
+        MERGES.Add(My.Computer.FileSystem.GetFileInfo(MERGE).Name)
       End If
     Next
 
@@ -1489,19 +1473,15 @@ Public Class MAIN_PROJECT_Class
     Dim CCCOL As Collection
     Dim CCX As Collection
 
-    Dim XR As New SortedList
-
-    Dim KEUZELIST As String
-
-    Dim CCSHORT As String = G.P.GetFULLNAMEinENQ("RESPONSDATA_long.TXT")
+    Dim FULLDATA As String = G.P.GetFULLNAMEinENQ("RESPONSDATA_long.TXT")
     Dim FULL As String = G.P.GetFULLNAMEinENQ("LONGLABELS.TXT")
-    Dim CC As String = Cls.C.GetText(FULL)
+    Dim CC As String = CU.CC.C.GetText(FULL)
 
     ' A result starting with "ERR" means no saved selection, so the choices are built from the
     ' long data header as a "|"-separated list.
     If CC.StartsWith("ERR") Then
       CC = ""
-      CCCOL = FENVONEX.G.U.ConvertDelimitedCSV(CCSHORT)
+      CCCOL = FENVONEX.G.U.ConvertDelimitedCSV(FULLDATA)
       CCX = CCCOL.Item(1)
       For Each CC2 In CCX
         CC &= "|" & CC2
@@ -1510,7 +1490,7 @@ Public Class MAIN_PROJECT_Class
 
     CC = G.S.Go(CC, "Kies de velden waarvoor u de volledige antwoorden wilt", True, False)
     ' The selection is saved only when longer than 5 characters.
-    If CC.Length > 5 Then Cls.C.WriteText(FULL, CC, False, False)
+    If CC.Length > 5 Then CU.CC.C.WriteText(FULL, CC, False, False)
   End Sub
 
 End Class
