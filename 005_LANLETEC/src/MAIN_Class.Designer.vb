@@ -67,7 +67,7 @@ Partial Class MAIN_Class
         Me.M_DEVELOPER_TEST1 = New System.Windows.Forms.ToolStripMenuItem()
         Me.M_DEVELOPER_TESTFORM = New System.Windows.Forms.ToolStripMenuItem()
         Me.M_DEVELOPER_HELP = New System.Windows.Forms.ToolStripMenuItem()
-        Me.M_DEVELOPRE_DTEXP = New System.Windows.Forms.ToolStripMenuItem()
+        Me.M_DEVELOPER_DTEXP = New System.Windows.Forms.ToolStripMenuItem()
         Me.M_JOB = New System.Windows.Forms.ToolStripMenuItem()
         Me.M_LIJSTEN = New System.Windows.Forms.ToolStripMenuItem()
         Me.M_MERGE = New System.Windows.Forms.ToolStripMenuItem()
@@ -352,7 +352,7 @@ Partial Class MAIN_Class
         '
         'M_DEVELOPER
         '
-        Me.M_DEVELOPER.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.M_DEVELOPER_INSTALL, Me.M_DEVELOPER_TEST1, Me.M_DEVELOPER_TESTFORM, Me.M_DEVELOPER_HELP, Me.M_DEVELOPRE_DTEXP})
+        Me.M_DEVELOPER.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.M_DEVELOPER_INSTALL, Me.M_DEVELOPER_TEST1, Me.M_DEVELOPER_TESTFORM, Me.M_DEVELOPER_HELP, Me.M_DEVELOPER_DTEXP})
         Me.M_DEVELOPER.Name = "M_DEVELOPER"
         Me.M_DEVELOPER.Size = New System.Drawing.Size(81, 20)
         Me.M_DEVELOPER.Text = "DEVELOPER"
@@ -381,11 +381,11 @@ Partial Class MAIN_Class
         Me.M_DEVELOPER_HELP.Size = New System.Drawing.Size(212, 22)
         Me.M_DEVELOPER_HELP.Text = "HELP TEST"
         '
-        'M_DEVELOPRE_DTEXP
+        'M_DEVELOPER_DTEXP
         '
-        Me.M_DEVELOPRE_DTEXP.Name = "M_DEVELOPRE_DTEXP"
-        Me.M_DEVELOPRE_DTEXP.Size = New System.Drawing.Size(212, 22)
-        Me.M_DEVELOPRE_DTEXP.Text = "DRAAITAFEL EXPERIMENT"
+        Me.M_DEVELOPER_DTEXP.Name = "M_DEVELOPER_DTEXP"
+        Me.M_DEVELOPER_DTEXP.Size = New System.Drawing.Size(212, 22)
+        Me.M_DEVELOPER_DTEXP.Text = "DRAAITAFEL EXPERIMENT"
         '
         'M_JOB
         '
@@ -846,7 +846,7 @@ Partial Class MAIN_Class
     Friend WithEvents M_JOB As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents M_DEVELOPER_TESTFORM As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents M_DEVELOPER_HELP As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents M_DEVELOPRE_DTEXP As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents M_DEVELOPER_DTEXP As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents M_LIJSTEN As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents M_MERGE As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents M_MERGE_SELECT As System.Windows.Forms.ToolStripMenuItem

@@ -550,7 +550,7 @@ Public Class MAIN_Class
         t = t & vbCrLf & "STAP8: voer in admin VERGELIJK UIT "
         MsgBox(t)
     End Sub
-    Private Sub M_DEVELOPRE_DTEXP_Click(sender As Object, e As EventArgs) Handles M_DEVELOPRE_DTEXP.Click
+    Private Sub M_DEVELOPER_DTEXP_Click(sender As Object, e As EventArgs) Handles M_DEVELOPER_DTEXP.Click
         '
         ' gebruik om reports te debuggen
         If M_JOB.Tag = 2 Then

@@ -163,14 +163,14 @@ Public Class DeveloperTests
             Assert.True(M.Enabled)
             CLICK(M, "M_DEVELOPER_HELP")
             Assert.StartsWith("VERGELIJK TEST RESULTATEN MET SPSS", D.TEXTS.Last())
-            CLICK(M, "M_DEVELOPRE_DTEXP")
+            CLICK(M, "M_DEVELOPER_DTEXP")
             Assert.False(RTF.Visible)
             FRIEND_(M, "M_JOB").Tag = 2
             D.ANSWERS.Enqueue("Naar Rapport")
-            CLICK(M, "M_DEVELOPRE_DTEXP")
+            CLICK(M, "M_DEVELOPER_DTEXP")
             Assert.True(RTF.Visible)
             D.ANSWERS.Enqueue("Terug")
-            CLICK(M, "M_DEVELOPRE_DTEXP")
+            CLICK(M, "M_DEVELOPER_DTEXP")
             Assert.True(M.Enabled)
         End Using
         M.Hide()
