@@ -52,7 +52,7 @@ Public Class DT_Class
 #Region "selctie"
 
 
-    Sub DT_WORK_CellClick(ByVal ROW As Integer, ByVal COL As Integer)
+    Sub DT_WORK_ColumnHeaderMouseClick(ByVal ROW As Integer, ByVal COL As Integer)
         Dim RIJLABELSCOUNT As Integer = RIJLABELS.ChildNodes.Count
         ' Row -1 is the column header. The first columns are the row labels and the rest are
         ' KOLOMMEN. With 2 row labels, column 3 is KOLOMMEN child 1.
@@ -183,7 +183,7 @@ Public Class DT_Class
         G.MAIN.CurrentSelect = SELECTIENAAM
         G.MAIN.SelectIsVisible = True
         G.MAIN.UpdateTitel()
-        ' Header clicks open the row-label and statistic dialogs (see DT_WORK_CellClick), so the
+        ' Header clicks open the row-label and statistic dialogs (see DT_WORK_ColumnHeaderMouseClick), so the
         ' columns must not sort on click.
         For I As Integer = 0 To G.MAIN.DT_WORK.ColumnCount - 1
             G.MAIN.DT_WORK.Columns(I).SortMode = DataGridViewColumnSortMode.NotSortable

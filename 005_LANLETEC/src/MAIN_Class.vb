@@ -194,8 +194,8 @@ Public Class MAIN_Class
     Private Sub DG_PROJECT_CellClick(sender As Object, e As DataGridViewCellEventArgs) Handles DG_PROJECT.CellClick
         G.MAIN_PROJECT.GROEPEN_CellClick(e.RowIndex, e.ColumnIndex)
     End Sub
-    Private Sub DT_WORK_CellClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles DT_WORK.ColumnHeaderMouseClick
-        G.DT.DT_WORK_CellClick(e.RowIndex, e.ColumnIndex)
+    Private Sub DT_WORK_ColumnHeaderMouseClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles DT_WORK.ColumnHeaderMouseClick
+        G.DT.DT_WORK_ColumnHeaderMouseClick(e.RowIndex, e.ColumnIndex)
     End Sub
     Private Sub but_DT_VELDEN_SELECT_ALL_Click(sender As Object, e As EventArgs) Handles but_DT_VELDEN_SELECT_ALL.Click
         G.DT.but_DT_VELDEN_SELECT_ALL_Click()
