@@ -17,8 +17,8 @@ namespace LIJSTEN
 
         XmlDocument XMLSource = new XmlDocument { XmlResolver = null };
         /// <summary>
-        /// A single shared instance; closing it with Terug only hides it, so grid and open state
-        /// stay alive between visits.
+        /// A single shared instance; Terug closes the dialog, which hides it without disposing it,
+        /// so grid and open state stay alive between visits.
         /// </summary>
         public static LIJSTEN_M M = new LIJSTEN_M();
 
@@ -58,7 +58,7 @@ namespace LIJSTEN
 
         void M_TERUG_Click(object sender, EventArgs e)
         {
-            Hide();
+            Close();
         }
 
 

@@ -54,6 +54,28 @@ namespace CU.Tests
         }
 
         [Fact]
+        public void Terug_EndsTheDialog_OwnerWorksAgain_ListStaysOpen()
+        {
+            EXCELTests.ROOT();
+            G.U.SetT("USERS", "");
+            LIJSTEN_M F = LIJSTEN_M.M;
+            DataGridView T = F.Controls.OfType<DataGridView>().First();
+            ToolStripMenuItem TERUG = F.Controls.OfType<MenuStrip>().First().Items.OfType<ToolStripMenuItem>().First(I => I.Text == "Terug");
+            MENU(F, "M_LIJSTEN_OPEN_Click");
+            using (Form OWNER = new Form())
+            using (Timer K = new Timer { Interval = 50 })
+            {
+                OWNER.Show();
+                K.Tick += (s, e) => { if (F.Visible) TERUG.PerformClick(); };
+                K.Start();
+                F.ShowDialog(OWNER);
+                Assert.True(OWNER.Enabled);
+                F.ShowDialog(OWNER);
+                Assert.Equal("USER", T[0, 0].Value);
+            }
+        }
+
+        [Fact]
         public void ImportEXCEL_ShowsTheColumnsChosenInTheMenu()
         {
             string ROOTDIR = EXCELTests.ROOT();
